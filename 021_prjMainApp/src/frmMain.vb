@@ -1,0 +1,21 @@
+''' <summary>
+''' The main app: one tab page a widget, and a log of the errors and requests the widgets report.
+''' </summary>
+Public Class frmMain
+
+    Public Sub AddLog(ByVal SubName As String, ByVal ErrorMsg As String)
+        Me.lstLog.Items.Add(Now.ToString("HH:mm:ss") & "  " & SubName & ": " & ErrorMsg)
+        Me.lstLog.TopIndex = Me.lstLog.Items.Count - 1
+    End Sub
+
+    Private Function AddPage(ByVal Title As String, ByVal Widget As Control) As TabPage
+        Dim page As New TabPage(Title)
+        Widget.Dock = DockStyle.Fill
+        page.Controls.Add(Widget)
+        Me.tcWidgets.TabPages.Add(page)
+        Return page
+    End Function
+
+    Private Sub frmMain_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+    End Sub
+End Class
