@@ -2,13 +2,16 @@
 ''' The main app: one tab page a widget, and a log of the errors and requests the widgets report.
 ''' </summary>
 Public Class frmMain
+    Public ServiceUrl As String = My.Settings.ServiceUrl
+    Public FeedUrl As String = My.Settings.FeedUrl
+    Public KeyAuth As String = My.Settings.KeyAuth
 
     Public Sub AddLog(ByVal SubName As String, ByVal ErrorMsg As String)
         Me.lstLog.Items.Add(Now.ToString("HH:mm:ss") & "  " & SubName & ": " & ErrorMsg)
         Me.lstLog.TopIndex = Me.lstLog.Items.Count - 1
     End Sub
 
-    Private Function AddPage(ByVal Title As String, ByVal Widget As Control) As TabPage
+    Public Function AddPage(ByVal Title As String, ByVal Widget As Control) As TabPage
         Dim page As New TabPage(Title)
         Widget.Dock = DockStyle.Fill
         page.Controls.Add(Widget)
