@@ -19,6 +19,22 @@ Public Class frmMain
         Return page
     End Function
 
+    Public Function AddMostActiveByPeriodPage() As prjMostActiveByPeriod.wcMostActiveByPeriod
+        Dim widget As New prjMostActiveByPeriod.wcMostActiveByPeriod()
+        AddHandler widget.SendErrorMsg, AddressOf Me.AddLog
+        Me.AddPage("Most Active by Period", widget)
+        Return widget
+    End Function
+
+    Public Function AddComparativeRelativeStrengthPage() As ComparativeRelativeStrength.ucComparativeRelativeStrength
+        Dim widget As New ComparativeRelativeStrength.ucComparativeRelativeStrength()
+        AddHandler widget.SendErrorMsg, AddressOf Me.AddLog
+        Me.AddPage("Comparative Relative Strength", widget)
+        Return widget
+    End Function
+
     Private Sub frmMain_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+        Me.AddMostActiveByPeriodPage()
+        Me.AddComparativeRelativeStrengthPage()
     End Sub
 End Class
