@@ -100,7 +100,7 @@ Public Class GridColumn
         ' The hit zone is the right edge plus or minus 5 pixels, exclusive on both sides. For
         ' example, with Right 200 and a DisplayItemRect.X of 0, x from 196 to 204 counts. The y
         ' range includes both edges.
-        If y >= Rect.Y And y <= Rect.Bottom And x > Rect.Right - 5 - pCtrl.DisplayItemRect.X And x < Rect.Right + 5 - pCtrl.DisplayItemRect.X Then
+        If y >= Rect.Y And y <= Rect.Bottom And x > Rect.Right - 5 + pCtrl.DisplayItemRect.X And x < Rect.Right + 5 + pCtrl.DisplayItemRect.X Then
             Return True
         End If
         Return False

@@ -563,12 +563,12 @@ Public Class ucFundamantalRanking
             For i As Integer = 0 To arrayDataInTable.Count - 1 Step 2
                 Dim obody As clsSymbol = arrayDataInTable(i)
                 If obody.rowIndex Mod 2 = 0 Then
-                    oGridList.set_BackColorMatrix(obody.rowIndex, 1, oRowAColor)
-                    oGridList.set_BackColorMatrix(obody.rowIndex, 2, oRowAColor)
-                    oGridList.set_BackColorMatrix(obody.rowIndex, 3, oRowAColor)
-                    oGridList.set_BackColorMatrix(obody.rowIndex, 4, oRowAColor)
-                    oGridList.set_BackColorMatrix(obody.rowIndex, 5, oRowAColor)
-                    oGridList.set_BackColorMatrix(obody.rowIndex, 6, oRowAColor)
+                    oGridList.BackColorMatrix(obody.rowIndex, 1) = oRowAColor
+                    oGridList.BackColorMatrix(obody.rowIndex, 2) = oRowAColor
+                    oGridList.BackColorMatrix(obody.rowIndex, 3) = oRowAColor
+                    oGridList.BackColorMatrix(obody.rowIndex, 4) = oRowAColor
+                    oGridList.BackColorMatrix(obody.rowIndex, 5) = oRowAColor
+                    oGridList.BackColorMatrix(obody.rowIndex, 6) = oRowAColor
                 End If
             Next
 
@@ -585,12 +585,12 @@ Public Class ucFundamantalRanking
             For i As Integer = 0 To arrayDataInTable.Count - 1 Step 1
                 Dim obody As clsSymbol = arrayDataInTable(i)
                 If obody.rowIndex Mod 2 > 0 Or obody.rowIndex Mod 2 < 0 Then
-                    oGridList.set_BackColorMatrix(obody.rowIndex, 1, oRowBColor)
-                    oGridList.set_BackColorMatrix(obody.rowIndex, 2, oRowBColor)
-                    oGridList.set_BackColorMatrix(obody.rowIndex, 3, oRowBColor)
-                    oGridList.set_BackColorMatrix(obody.rowIndex, 4, oRowBColor)
-                    oGridList.set_BackColorMatrix(obody.rowIndex, 5, oRowBColor)
-                    oGridList.set_BackColorMatrix(obody.rowIndex, 6, oRowBColor)
+                    oGridList.BackColorMatrix(obody.rowIndex, 1) = oRowBColor
+                    oGridList.BackColorMatrix(obody.rowIndex, 2) = oRowBColor
+                    oGridList.BackColorMatrix(obody.rowIndex, 3) = oRowBColor
+                    oGridList.BackColorMatrix(obody.rowIndex, 4) = oRowBColor
+                    oGridList.BackColorMatrix(obody.rowIndex, 5) = oRowBColor
+                    oGridList.BackColorMatrix(obody.rowIndex, 6) = oRowBColor
                 End If
             Next
         Catch ex As Exception
@@ -604,7 +604,7 @@ Public Class ucFundamantalRanking
         Try
             For i As Integer = 0 To arrayDataInTable.Count - 1 Step 1
                 Dim obody As clsSymbol = arrayDataInTable(i)
-                oGridList.set_ForeColorMatrix(obody.rowIndex, 6, oDateColor)
+                oGridList.ForeColorMatrix(obody.rowIndex, 6) = oDateColor
             Next
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString(), ex)
@@ -620,7 +620,7 @@ Public Class ucFundamantalRanking
     Private Sub SetBgPerChgColor()
         Try
             If Not oGridList Is Nothing Then
-                oGridList.set_BackColorMatrix(1, 5, oBgPerChgColumnColor)
+                oGridList.BackColorMatrix(1, 5) = oBgPerChgColumnColor
             End If
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString(), ex)
@@ -664,7 +664,7 @@ Public Class ucFundamantalRanking
         Try
             NumColumn = UBound(arrColName)
             For j As Integer = 1 To NumColumn Step 1
-                oGridList.set_ForeColorMatrix(1, j, FontHeaderColor)
+                oGridList.ForeColorMatrix(1, j) = FontHeaderColor
             Next
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString(), ex)
@@ -679,9 +679,9 @@ Public Class ucFundamantalRanking
             NumColumn = UBound(arrColName)
             For j As Integer = 1 To NumColumn Step 1
                 If j <> 5 Then
-                    oGridList.set_BackColorMatrix(1, j, HeaderBgColor)
+                    oGridList.BackColorMatrix(1, j) = HeaderBgColor
                 Else
-                    oGridList.set_BackColorMatrix(1, 5, oBgPerChgColumnColor)
+                    oGridList.BackColorMatrix(1, 5) = oBgPerChgColumnColor
                 End If
 
             Next
@@ -800,8 +800,8 @@ Public Class ucFundamantalRanking
                 strTemp = arrColName(i)
                 oGridList.AddColumn(strTemp, (PictureBox1.Width / (arrColName.Length - 1)))
                 oGridList.InitialEditColumn(strTemp, (PictureBox1.Width / (arrColName.Length - 1)), -1) ' ชื่อ colum , ความกว้าง 
-                oGridList.set_TextAlignMatrix(0, i, 1)
-                oGridList.set_FontBoldMatrix(0, i, True)
+                oGridList.TextAlignMatrix(0, i) = 1
+                oGridList.FontBoldMatrix(0, i) = True
             Next
             oGridList.PictureBox = PictureBox1
 
@@ -852,7 +852,7 @@ Public Class ucFundamantalRanking
             Dim strTemp As String = ""
             For i As Integer = 1 To UBound(arrColName) Step 1
                 strTemp = arrColName(i)
-                oGridList.set_TextMatrix(1, i, strTemp)
+                oGridList.TextMatrix(1, i) = strTemp
             Next
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString(), ex)
@@ -867,11 +867,11 @@ Public Class ucFundamantalRanking
 
         Try
             oGridList.AddItem("")
-            oGridList.set_MergeColumnMatrix(2, 1, UBound(arrColName))  'row col 
-            oGridList.set_TextAlignMatrix(2, 1, 1)
-            oGridList.set_BackColorMatrix(2, 1, BgColor)
-            oGridList.set_TextMatrix(2, 1, "Loading...")
-            oGridList.set_ForeColorMatrix(2, 1, NormalColor)
+            oGridList.MergeColumnMatrix(2, 1) = UBound(arrColName)  'row col 
+            oGridList.TextAlignMatrix(2, 1) = 1
+            oGridList.BackColorMatrix(2, 1) = BgColor
+            oGridList.TextMatrix(2, 1) = "Loading..."
+            oGridList.ForeColorMatrix(2, 1) = NormalColor
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString(), ex)
         End Try
@@ -883,11 +883,11 @@ Public Class ucFundamantalRanking
     ''' </summary>
     Private Sub SetNothingDataInTable()
         Try
-            oGridList.set_MergeColumnMatrix(2, 1, UBound(arrColName))  'row col 
-            oGridList.set_TextAlignMatrix(2, 1, 1)
-            oGridList.set_BackColorMatrix(2, 1, BgColor)
-            oGridList.set_TextMatrix(2, 1, "No Data")
-            oGridList.set_ForeColorMatrix(2, 1, NormalColor)
+            oGridList.MergeColumnMatrix(2, 1) = UBound(arrColName)  'row col 
+            oGridList.TextAlignMatrix(2, 1) = 1
+            oGridList.BackColorMatrix(2, 1) = BgColor
+            oGridList.TextMatrix(2, 1) = "No Data"
+            oGridList.ForeColorMatrix(2, 1) = NormalColor
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString(), ex)
         End Try
@@ -1147,69 +1147,69 @@ Public Class ucFundamantalRanking
                 ' rowIndex is even for ranks 1, 3, 5 and so on, which take TableRowAColor. Odd
                 ' rows take TableRowBColor.
                 If body.rowIndex Mod 2 = 0 Then
-                    oGridList.set_BackColorMatrix(body.rowIndex, 1, oRowAColor)   ' set Color Row
-                    oGridList.set_BackColorMatrix(body.rowIndex, 2, oRowAColor)
-                    oGridList.set_BackColorMatrix(body.rowIndex, 3, oRowAColor)
-                    oGridList.set_BackColorMatrix(body.rowIndex, 4, oRowAColor)
-                    oGridList.set_BackColorMatrix(body.rowIndex, 5, oRowAColor)
-                    oGridList.set_BackColorMatrix(body.rowIndex, 6, oRowAColor)
+                    oGridList.BackColorMatrix(body.rowIndex, 1) = oRowAColor   ' set Color Row
+                    oGridList.BackColorMatrix(body.rowIndex, 2) = oRowAColor
+                    oGridList.BackColorMatrix(body.rowIndex, 3) = oRowAColor
+                    oGridList.BackColorMatrix(body.rowIndex, 4) = oRowAColor
+                    oGridList.BackColorMatrix(body.rowIndex, 5) = oRowAColor
+                    oGridList.BackColorMatrix(body.rowIndex, 6) = oRowAColor
                 Else
-                    oGridList.set_BackColorMatrix(body.rowIndex, 1, oRowBColor)   ' set Color Row
-                    oGridList.set_BackColorMatrix(body.rowIndex, 2, oRowBColor)
-                    oGridList.set_BackColorMatrix(body.rowIndex, 3, oRowBColor)
-                    oGridList.set_BackColorMatrix(body.rowIndex, 4, oRowBColor)
-                    oGridList.set_BackColorMatrix(body.rowIndex, 5, oRowBColor)
-                    oGridList.set_BackColorMatrix(body.rowIndex, 6, oRowBColor)
+                    oGridList.BackColorMatrix(body.rowIndex, 1) = oRowBColor   ' set Color Row
+                    oGridList.BackColorMatrix(body.rowIndex, 2) = oRowBColor
+                    oGridList.BackColorMatrix(body.rowIndex, 3) = oRowBColor
+                    oGridList.BackColorMatrix(body.rowIndex, 4) = oRowBColor
+                    oGridList.BackColorMatrix(body.rowIndex, 5) = oRowBColor
+                    oGridList.BackColorMatrix(body.rowIndex, 6) = oRowBColor
                 End If
 
                 ' Rank is rowIndex - 1, so row 4 shows " 3". The leading space on the symbol is
                 ' removed again by Trim before Drag is raised.
-                oGridList.set_TextMatrix(body.rowIndex, 1, " " + (body.rowIndex - 1).ToString("#,##0"))
-                oGridList.set_TextMatrix(body.rowIndex, 2, " " + body.Symbol)
+                oGridList.TextMatrix(body.rowIndex, 1) = " " + (body.rowIndex - 1).ToString("#,##0")
+                oGridList.TextMatrix(body.rowIndex, 2) = " " + body.Symbol
                 ' Zero is shown as "N/A", just like NaN, so a real zero cannot be told apart from
                 ' a missing value.
                 If body.NetProfitFirst = 0 Then
-                    oGridList.set_TextMatrix(body.rowIndex, 3, "N/A")
+                    oGridList.TextMatrix(body.rowIndex, 3) = "N/A"
                 Else
                     If body.NetProfitFirst.ToString("#,##0.#0") = "NaN" Then
-                        oGridList.set_TextMatrix(body.rowIndex, 3, "N/A")
+                        oGridList.TextMatrix(body.rowIndex, 3) = "N/A"
                     Else
-                        oGridList.set_TextMatrix(body.rowIndex, 3, body.NetProfitFirst.ToString("#,##0.#0"))
+                        oGridList.TextMatrix(body.rowIndex, 3) = body.NetProfitFirst.ToString("#,##0.#0")
                     End If
                 End If
                 If body.NetProfitLast = 0 Then
-                    oGridList.set_TextMatrix(body.rowIndex, 4, "N/A")
+                    oGridList.TextMatrix(body.rowIndex, 4) = "N/A"
                 Else
                     If body.NetProfitLast.ToString("##,##0.#0") = "NaN" Then
-                        oGridList.set_TextMatrix(body.rowIndex, 4, "N/A")
+                        oGridList.TextMatrix(body.rowIndex, 4) = "N/A"
                     Else
-                        oGridList.set_TextMatrix(body.rowIndex, 4, body.NetProfitLast.ToString("##,##0.#0"))
+                        oGridList.TextMatrix(body.rowIndex, 4) = body.NetProfitLast.ToString("##,##0.#0")
                     End If
                 End If
                 If body.PerChg = 0 Then
-                    oGridList.set_TextMatrix(body.rowIndex, 5, "N/A")
+                    oGridList.TextMatrix(body.rowIndex, 5) = "N/A"
                 Else
                     If body.PerChg.ToString("#,##0.#0") = "NaN" Then
-                        oGridList.set_TextMatrix(body.rowIndex, 5, "N/A")
+                        oGridList.TextMatrix(body.rowIndex, 5) = "N/A"
                     Else
-                        oGridList.set_TextMatrix(body.rowIndex, 5, body.PerChg.ToString("#,##0.#0"))
+                        oGridList.TextMatrix(body.rowIndex, 5) = body.PerChg.ToString("#,##0.#0")
                     End If
                 End If
-                oGridList.set_TextMatrix(body.rowIndex, 6, body.DateOf)
+                oGridList.TextMatrix(body.rowIndex, 6) = body.DateOf
                 If body.NetProfitFirst <> 0 And body.NetProfitLast <> 0 Then
                     If body.PerChg.ToString("#,##0.#0") <> "NaN" Then
-                        oGridList.set_TextMatrix(body.rowIndex, 5, body.PerChg.ToString("#,##0.#0"))
+                        oGridList.TextMatrix(body.rowIndex, 5) = body.PerChg.ToString("#,##0.#0")
                     End If
                 End If
 
-                oGridList.set_TextAlignMatrix(body.rowIndex, 1, 1)
-                oGridList.set_TextAlignMatrix(body.rowIndex, 2, 0)
-                oGridList.set_TextAlignMatrix(body.rowIndex, 3, 2)
-                oGridList.set_TextAlignMatrix(body.rowIndex, 4, 2)
-                oGridList.set_TextAlignMatrix(body.rowIndex, 5, 2)
-                oGridList.set_TextAlignMatrix(body.rowIndex, 6, 2)
+                oGridList.TextAlignMatrix(body.rowIndex, 1) = 1
+                oGridList.TextAlignMatrix(body.rowIndex, 2) = 0
+                oGridList.TextAlignMatrix(body.rowIndex, 3) = 2
+                oGridList.TextAlignMatrix(body.rowIndex, 4) = 2
+                oGridList.TextAlignMatrix(body.rowIndex, 5) = 2
+                oGridList.TextAlignMatrix(body.rowIndex, 6) = 2
 
-                oGridList.set_ForeColorMatrix(body.rowIndex, 6, oDateColor)
+                oGridList.ForeColorMatrix(body.rowIndex, 6) = oDateColor
 
             Next
 
@@ -1249,7 +1249,7 @@ Public Class ucFundamantalRanking
                     ColumnWidth = arrMinWidthColumn(ncols)
                 End If
 
-                oGridList.set_ColumnWidth(ncols, ColumnWidth)
+                oGridList.ColumnWidth(ncols) = ColumnWidth
             Next
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString(), ex)
@@ -1274,8 +1274,8 @@ Public Class ucFundamantalRanking
                 ' empty cell passes "".
                 If e.Button = Windows.Forms.MouseButtons.Right Then
                     If Not oGridList Is Nothing Then
-                        If Not oGridList.get_TextMatrix(Row, 2) = "" And Not Row = 1 Then
-                            RaiseEvent OpenWith(oGridList.get_TextMatrix(Row, 2))
+                        If Not oGridList.TextMatrix(Row, 2) = "" And Not Row = 1 Then
+                            RaiseEvent OpenWith(oGridList.TextMatrix(Row, 2))
                         Else
                             RaiseEvent OpenWith("")
                         End If
@@ -1288,10 +1288,10 @@ Public Class ucFundamantalRanking
                 If Not Col = 2 Then Exit Sub
                 If e.Button = MouseButtons.Left Then
                     If Not oGridList Is Nothing Then
-                        If Not oGridList.get_TextMatrix(Row, Col) = "" Then
+                        If Not oGridList.TextMatrix(Row, Col) = "" Then
 
-                            If Not oGridList.get_TextMatrix(Row, Col) = "Enter" Then
-                                RaiseEvent Drag(oGridList.get_TextMatrix(Row, Col).Trim, oGridList.get_ForeColorMatrix(Row, Col))
+                            If Not oGridList.TextMatrix(Row, Col) = "Enter" Then
+                                RaiseEvent Drag(oGridList.TextMatrix(Row, Col).Trim, oGridList.ForeColorMatrix(Row, Col))
                             End If
                         End If
                     End If
@@ -1650,34 +1650,34 @@ Public Class ucFundamantalRanking
             For i As Integer = 0 To arrayDataInTable.Count - 1 Step 1
                 Dim obody As clsSymbol = arrayDataInTable(i)
                 If obody.NetProfitLast > 0 Then
-                    oGridList.set_ForeColorMatrix(obody.rowIndex, 4, UpColor)
+                    oGridList.ForeColorMatrix(obody.rowIndex, 4) = UpColor
                 ElseIf obody.NetProfitLast < 0 Then
-                    oGridList.set_ForeColorMatrix(obody.rowIndex, 4, DownColor)
+                    oGridList.ForeColorMatrix(obody.rowIndex, 4) = DownColor
                 Else
-                    oGridList.set_ForeColorMatrix(obody.rowIndex, 4, NormalColor)
+                    oGridList.ForeColorMatrix(obody.rowIndex, 4) = NormalColor
                 End If
 
 
                 If obody.NetProfitFirst > 0 Then
-                    oGridList.set_ForeColorMatrix(obody.rowIndex, 3, UpColor)
+                    oGridList.ForeColorMatrix(obody.rowIndex, 3) = UpColor
 
                 ElseIf obody.NetProfitFirst < 0 Then
-                    oGridList.set_ForeColorMatrix(obody.rowIndex, 3, DownColor)
+                    oGridList.ForeColorMatrix(obody.rowIndex, 3) = DownColor
                 Else
-                    oGridList.set_ForeColorMatrix(obody.rowIndex, 3, NormalColor)
+                    oGridList.ForeColorMatrix(obody.rowIndex, 3) = NormalColor
                 End If
 
 
                 If obody.PerChg > 0 Then
-                    oGridList.set_ForeColorMatrix(obody.rowIndex, 2, UpColor)
-                    oGridList.set_ForeColorMatrix(obody.rowIndex, 5, UpColor)
+                    oGridList.ForeColorMatrix(obody.rowIndex, 2) = UpColor
+                    oGridList.ForeColorMatrix(obody.rowIndex, 5) = UpColor
 
                 ElseIf obody.PerChg < 0 Then
-                    oGridList.set_ForeColorMatrix(obody.rowIndex, 2, DownColor)
-                    oGridList.set_ForeColorMatrix(obody.rowIndex, 5, DownColor)
+                    oGridList.ForeColorMatrix(obody.rowIndex, 2) = DownColor
+                    oGridList.ForeColorMatrix(obody.rowIndex, 5) = DownColor
                 Else
-                    oGridList.set_ForeColorMatrix(obody.rowIndex, 2, NormalColor)
-                    oGridList.set_ForeColorMatrix(obody.rowIndex, 5, NormalColor)
+                    oGridList.ForeColorMatrix(obody.rowIndex, 2) = NormalColor
+                    oGridList.ForeColorMatrix(obody.rowIndex, 5) = NormalColor
                 End If
 
             Next
