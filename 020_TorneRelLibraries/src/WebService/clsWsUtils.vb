@@ -1,0 +1,7 @@
+Namespace WebService
+    ''' <summary>
+    ''' Helpers of the web-service client (imported under the alias WS; no member is used yet).
+    ''' </summary>
+    Public Class clsWsUtils
+    End Class
+End Namespace

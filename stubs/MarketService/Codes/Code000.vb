@@ -1,0 +1,23 @@
+' Stand-in service code 000 (the host's lists): the symbol universe, the sectors and the industries with their
+' broadcast ids, computed from market.xml.
+
+Partial Public Class Market
+    ''' <summary>
+    ''' SYMBOL: "A|B|…" (upper case); SECTOR: "sector;SIV id|…"; INDUSTRY / INDUSTRYMAI: "industry;broadcast id|…"
+    ''' of the SET / mai industries.
+    ''' </summary>
+    Private Function Code000(ByVal Param As String) As String
+        Select Case Param.Trim().ToUpperInvariant()
+            Case "SYMBOL"
+                Return String.Join("|", Me.Stocks.Select(Function(s) s.Symbol))
+            Case "SECTOR"
+                Return String.Join("|", Me.Sectors.Select(Function(g) g.Symbol & ";" & g.Id))
+            Case "INDUSTRY"
+                Return String.Join("|", Me.Industries.Where(Function(g) g.Market = "SET").Select(Function(g) g.Symbol & ";" & g.Id))
+            Case "INDUSTRYMAI"
+                Return String.Join("|", Me.Industries.Where(Function(g) g.Market = "mai").Select(Function(g) g.Symbol & ";" & g.Id))
+            Case Else
+                Return "WS_ERROR:Bad parameter " & Param
+        End Select
+    End Function
+End Class

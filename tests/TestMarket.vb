@@ -1,0 +1,52 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports MarketService
+
+''' <summary>
+''' One in-process market service (stubs/MarketService on the repo's market.xml) on a free loopback port, shared by all tests.
+''' </summary>
+Public Module TestMarket
+    Public ReadOnly Server As MarketServer = StartServer()
+
+    Private Function StartServer() As MarketServer
+        Dim folder As String = Path.GetDirectoryName(New Uri(GetType(TestMarket).Assembly.CodeBase).LocalPath)
+        Dim probe As New TcpListener(IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port As Integer = CType(probe.LocalEndpoint, IPEndPoint).Port
+        probe.Stop()
+        Dim result As New MarketServer(Market.Load(Path.Combine(folder, "market.xml")), port)
+        result.Start()
+        Return result
+    End Function
+
+    Public ReadOnly Property ServiceUrl() As String
+        Get
+            Return Server.Url
+        End Get
+    End Property
+
+    Public ReadOnly Property FeedUrl() As String
+        Get
+            Return Server.FeedUrl
+        End Get
+    End Property
+
+    ''' <summary>A main form joined to the test market, its lists loaded.</summary>
+    Public Function NewMain() As prjMainApp.frmMain
+        Dim main As New prjMainApp.frmMain With {.ServiceUrl = ServiceUrl, .FeedUrl = FeedUrl}
+        main.LoadLists()
+        Return main
+    End Function
+
+    ''' <summary>Runs the message loop until the condition holds (True) or the time is up (False).</summary>
+    Public Function Pump(ByVal condition As Func(Of Boolean), Optional ByVal timeoutMs As Integer = 10000) As Boolean
+        Dim watch As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
+        While Not condition()
+            If watch.ElapsedMilliseconds > timeoutMs Then Return False
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        End While
+        Return True
+    End Function
+End Module
