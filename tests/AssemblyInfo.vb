@@ -1,0 +1,2 @@
+' WinForms under Mono is not safe to drive from several test threads at once.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
