@@ -11,7 +11,6 @@ Partial Public Class wcMarketInfo
     Public oMarketInfo As clsMarketInfo
     Private oMsg As TorneRel.Libraries.BroadcastMsg.Message
     Private WithEvents ws As TorneRel.Libraries.WebService.wsRef.Service
-    Const ColWidth As Double = (1 / 3) * 100
     Public bLoaded As Boolean
 
     Private arrTextColumn() As String

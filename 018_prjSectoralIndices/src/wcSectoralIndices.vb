@@ -1232,7 +1232,7 @@ Public Class wcSectoralIndices
             Call GetDC()
             With oGridlistSector
                 If m_PageSector = 1 Then
-                    For i = 2 To oSectorList.Sectors.Count
+                    For i = 2 To oSectorList.Sectors.Count + 1
                         oSector = oSectorList.Sectors(i - 2)
                         oGridlistSector.TextMatrix(i + 1, 1) = oSector.Sector
                         oGridlistSector.TextMatrix(i + 1, 2) = oSector.Prev
