@@ -2,7 +2,7 @@
 ''' Value type, so assigning or passing a Sector copies every field.
 ''' </summary>
 Public Structure Sector
-    Public Name As String
+    Public a As String
     Public Index As Double
     Public Chg As Double
     Public PChg As Double
