@@ -1176,7 +1176,7 @@ Public Class ucFScoreGScoreAnalysis
                     GetWebService(newSymbol)
                     tscbsymbol.Text = "Enter"
                 ElseIf CheckInAutoComplete(newSymbol) Then
-                    SymbolList = newSymbol
+                    m_SymbolList = newSymbol
                     GetWebService(newSymbol)
                 ElseIf SymbolList <> "" Then
                     tscbsymbol.Text = SymbolList
