@@ -54,19 +54,25 @@ Public Class Form246Tests
         Assert.Empty(main.lstLog.Items.Cast(Of String)())
     End Sub
 
-    <Fact>
-    Public Sub EachColumnSortsByItsType()
-        Dim main As frmMain = TestMarket.NewMain()
-        Dim grid As StockGridList = Part(Of StockGridList)(Me.LoadSymbol(main, "ptt"), "oGridlist")
+    Private Sub ClickHeader(ByVal widget As wcForm246, ByVal grid As StockGridList, ByVal col As Integer)
+        Dim x As Integer = grid.LeftPos + Enumerable.Range(1, col - 1).Sum(Function(c) grid.ColumnWidth(c)) + 5
+        Raise(Part(Of PictureBox)(widget, "PictureBox1"), "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, x, grid.TopPos + 2, 0))
+    End Sub
 
-        ' % held sorts as numbers (51.11 above 6.38), the person as text, the date as dates.
-        grid.TypeSorting = StockGridList.TypeSort.desc
-        grid.SortProcess(grid.GetColumnByName("%รวมที่มีอยู่"))
+    <Fact>
+    Public Sub ClickOnAHeaderSortsByItsColumnTypeAndASecondClickTurnsItRound()
+        Dim main As frmMain = TestMarket.NewMain()
+        Dim widget As wcForm246 = Me.LoadSymbol(main, "ptt")
+        Dim grid As StockGridList = Part(Of StockGridList)(widget, "oGridlist")
+
+        ' % held sorts as numbers (2.17 below 51.11), the person as text, the date as dates.
+        Me.ClickHeader(widget, grid, 5)
+        Assert.Equal({"2.17", "5.03", "6.38", "51.11"}, Me.Column(grid, 5))
+        Me.ClickHeader(widget, grid, 5)
         Assert.Equal({"51.11", "6.38", "5.03", "2.17"}, Me.Column(grid, 5))
-        grid.TypeSorting = CType(0, StockGridList.TypeSort)
-        grid.SortProcess(grid.GetColumnByName("บุคคล/บริษัท"))
+        Me.ClickHeader(widget, grid, 2)
         Assert.Equal({"Ministry of Finance", "Social Security Office", "Thai NVDR Co., Ltd.", "Vayupak Fund 1"}, Me.Column(grid, 2))
-        grid.SortProcess(grid.GetColumnByName("วันที่"))
+        Me.ClickHeader(widget, grid, 1)
         Assert.Equal({"2023-09-04", "2023-11-20", "2024-01-08", "2024-03-12"}, Me.Column(grid, 1))
     End Sub
 

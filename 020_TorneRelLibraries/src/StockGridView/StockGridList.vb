@@ -212,7 +212,7 @@ Namespace StockGridView
             End Set
         End Property
 
-        Private _CanSortByColumn As Boolean
+        Private _CanSortByColumn As Boolean = True
         Public Property CanSortByColumn() As Boolean
             Get
                 Return Me._CanSortByColumn
@@ -495,6 +495,22 @@ Namespace StockGridView
 
         Private Sub _PictureBox_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles _PictureBox.MouseMove
             Me.TrackMouse(e.X, e.Y)
+        End Sub
+
+        ''' <summary>
+        ''' A click on a header cell sorts by that column while CanSortByColumn is on; a second
+        ''' click on the same column turns the direction round.
+        ''' </summary>
+        Private Sub _PictureBox_MouseClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles _PictureBox.MouseClick
+            Dim i, j As Integer
+            If Not Me._CanSortByColumn OrElse e.Button <> MouseButtons.Left OrElse Not Me.HitTest(e.X, e.Y, i, j) OrElse i <> 0 Then Exit Sub
+            If Me._CurrentColumnSort Is Me.m_Columns(j) AndAlso Me._TypeSorting <> TypeSort.desc Then
+                Me._TypeSorting = TypeSort.desc
+            Else
+                Me._TypeSorting = CType(0, TypeSort)
+            End If
+            Me.SortProcess(Me.m_Columns(j))
+            Me._PictureBox.Invalidate()
         End Sub
 
         Private Sub _PictureBox_MouseLeave(ByVal sender As Object, ByVal e As EventArgs) Handles _PictureBox.MouseLeave
