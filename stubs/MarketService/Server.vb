@@ -8,12 +8,14 @@ Public Class MarketServer
     Private Const TEMPURI As String = "http://tempuri.org/"
     Private _Market As Market
     Private _Port As Integer
+    Private _Feed As Feed
     Private _Listener As HttpListener
     Private _Thread As Thread
 
     Public Sub New(ByVal market As Market, ByVal port As Integer)
         Me._Market = market
         Me._Port = port
+        Me._Feed = New Feed(market)
     End Sub
 
     Public ReadOnly Property Market() As Market
@@ -67,7 +69,7 @@ Public Class MarketServer
             If ctx.Request.HttpMethod = "POST" AndAlso String.Equals(path, "/Service.asmx", StringComparison.OrdinalIgnoreCase) Then
                 Me.AnswerSoap(ctx)
             ElseIf ctx.Request.HttpMethod = "GET" AndAlso path = "/feed" Then
-                ctx.Response.StatusCode = 404 : ctx.Response.Close()
+                Me._Feed.Serve(ctx)
             Else
                 ctx.Response.StatusCode = 404
                 ctx.Response.Close()
