@@ -9,7 +9,8 @@ Imports MarketService
 Public Module TestMarket
     Public ReadOnly Server As MarketServer = StartServer()
 
-    Private Function StartServer() As MarketServer
+    ''' <summary>A market service on a free loopback port, on its own copy of market.xml.</summary>
+    Public Function StartServer() As MarketServer
         Dim folder As String = Path.GetDirectoryName(New Uri(GetType(TestMarket).Assembly.CodeBase).LocalPath)
         Dim probe As New TcpListener(IPAddress.Loopback, 0)
         probe.Start()
@@ -26,15 +27,10 @@ Public Module TestMarket
         End Get
     End Property
 
-    Public ReadOnly Property FeedUrl() As String
-        Get
-            Return Server.FeedUrl
-        End Get
-    End Property
-
-    ''' <summary>A main form joined to the test market, its lists loaded.</summary>
+    ''' <summary>A main form joined to the test market, its lists loaded, without the feed, which would move the prices
+    ''' the tests read.</summary>
     Public Function NewMain() As prjMainApp.frmMain
-        Dim main As New prjMainApp.frmMain With {.ServiceUrl = ServiceUrl, .FeedUrl = FeedUrl}
+        Dim main As New prjMainApp.frmMain With {.ServiceUrl = ServiceUrl, .FeedUrl = ""}
         main.LoadLists()
         Return main
     End Function

@@ -192,13 +192,23 @@ Partial Public Class Market
             SyncLock Me
                 Select Case Code
                     Case "000" : Return Me.Code000(Param)
+                    Case "011" : Return Me.Code011(Param)
                     Case "013" : Return Me.Code013(Param)
+                    Case "023" : Return Me.Code023(Param)
                     Case "017" : Return Me.Code017(Param)
                     Case "044" : Return Me.Code044(Param)
                     Case "018" : Return Me.Code018(Param)
                     Case "0118" : Return Me.Code0118(Param)
+                    Case "0130" : Return Me.Code0130(Param)
+                    Case "0113" : Return Me.Code0113(Param)
+                    Case "0114" : Return Me.Code0114(Param)
+                    Case "0116" : Return Me.Code0116(Param)
+                    Case "0124" : Return Me.Code0124(Param)
+                    Case "0127" : Return Me.Code0127(Param)
+                    Case "0128" : Return Me.Code0128(Param)
                     Case "094" : Return Me.Code094(Param)
                     Case "095" : Return Me.Code095(Param)
+                    Case "032" : Return Me.Code032(Param)
                     Case Else : Return "WS_ERROR:Unknown code " & Code
                 End Select
             End SyncLock

@@ -49,6 +49,94 @@ Namespace My
                 Me("KeyAuth") = value
             End Set
         End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("200")> _
+        Public Property ExceptCategory() As String
+            Get
+                Return CType(Me("ExceptCategory"), String)
+            End Get
+            Set(ByVal value As String)
+                Me("ExceptCategory") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("AGRI;BANK;;ENERG;ICT")> _
+        Public Property SectorList() As String
+            Get
+                Return CType(Me("SectorList"), String)
+            End Get
+            Set(ByVal value As String)
+                Me("SectorList") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("SET;mai")> _
+        Public Property Markets() As String
+            Get
+                Return CType(Me("Markets"), String)
+            End Get
+            Set(ByVal value As String)
+                Me("Markets") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("NP,Net Profit#3M,6M,9M,12M|EPS,EPS#3M,6M,9M,12M")> _
+        Public Property RankingPermission() As String
+            Get
+                Return CType(Me("RankingPermission"), String)
+            End Get
+            Set(ByVal value As String)
+                Me("RankingPermission") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("PTT-W1;KBANK-C1;CPALL-P1;SET50-C1")> _
+        Public Property WarrantSymbols() As String
+            Get
+                Return CType(Me("WarrantSymbols"), String)
+            End Get
+            Set(ByVal value As String)
+                Me("WarrantSymbols") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("253;253;90;253")> _
+        Public Property WarrantTradings() As String
+            Get
+                Return CType(Me("WarrantTradings"), String)
+            End Get
+            Set(ByVal value As String)
+                Me("WarrantTradings") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute(";;;")> _
+        Public Property WarrantDividends() As String
+            Get
+                Return CType(Me("WarrantDividends"), String)
+            End Get
+            Set(ByVal value As String)
+                Me("WarrantDividends") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("2.5;2.5;2.5;2.5")> _
+        Public Property WarrantRiskFreeRates() As String
+            Get
+                Return CType(Me("WarrantRiskFreeRates"), String)
+            End Get
+            Set(ByVal value As String)
+                Me("WarrantRiskFreeRates") = value
+            End Set
+        End Property
     End Class
 End Namespace
 
