@@ -17,37 +17,28 @@ Namespace My
             End Get
         End Property
 
-        <Global.System.Configuration.UserScopedSettingAttribute(), _
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
          Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8710/Service.asmx")> _
-        Public Property ServiceUrl() As String
+        Public ReadOnly Property ServiceUrl() As String
             Get
                 Return CType(Me("ServiceUrl"), String)
             End Get
-            Set(ByVal value As String)
-                Me("ServiceUrl") = value
-            End Set
         End Property
 
-        <Global.System.Configuration.UserScopedSettingAttribute(), _
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
          Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8710/feed")> _
-        Public Property FeedUrl() As String
+        Public ReadOnly Property FeedUrl() As String
             Get
                 Return CType(Me("FeedUrl"), String)
             End Get
-            Set(ByVal value As String)
-                Me("FeedUrl") = value
-            End Set
         End Property
 
-        <Global.System.Configuration.UserScopedSettingAttribute(), _
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
          Global.System.Configuration.DefaultSettingValueAttribute("guest")> _
-        Public Property KeyAuth() As String
+        Public ReadOnly Property KeyAuth() As String
             Get
                 Return CType(Me("KeyAuth"), String)
             End Get
-            Set(ByVal value As String)
-                Me("KeyAuth") = value
-            End Set
         End Property
 
         <Global.System.Configuration.UserScopedSettingAttribute(), _
