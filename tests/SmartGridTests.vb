@@ -161,4 +161,28 @@ Public Class SmartGridTests
             Assert.Same(t.Rows(2).Items(2), grid.ActiveCell)
         End Using
     End Sub
+    <Fact>
+    Public Sub AClickOutsideTheTableClosesTheEditorAndFullRowSelectPaintsTheRowWithoutOne()
+        Using main As New frmMain()
+            Dim grid As SmartGrid = OpenGrid(main)
+            Dim t As GridTable = Table(grid)
+            ClickCell(grid, t.Rows(3).Items(3))
+            Assert.True(grid.ActiveCombo.Visible)
+            Mouse(grid, "Click", t.Columns(3).Rect.Right + 20, t.Rows(3).Rect.Y + 5)
+            Assert.False(grid.ActiveCombo.Visible)
+            Assert.Same(t.Rows(3).Items(3), grid.ActiveCell)
+
+            grid.AllowFullRowSelected = True
+            ClickCell(grid, t.Rows(2).Items(1))
+            Assert.Same(t.Rows(2), grid.ActiveRow)
+            Assert.False(grid.ActiveCombo.Visible)
+            Using bmp As New Bitmap(600, 300), g As Graphics = Graphics.FromImage(bmp)
+                t.Paint(g)
+                Dim selected As Rectangle = t.Rows(2).Items(3).Rect
+                Dim other As Rectangle = t.Rows(1).Items(3).Rect
+                Assert.Equal(t.FullRowSelectColor.ToArgb(), bmp.GetPixel(selected.X + selected.Width \ 2, selected.Y + selected.Height \ 2).ToArgb())
+                Assert.Equal(Color.White.ToArgb(), bmp.GetPixel(other.X + 5, other.Y + other.Height \ 2).ToArgb())
+            End Using
+        End Using
+    End Sub
 End Class
