@@ -146,8 +146,8 @@ Public Class FundamentalRankingTests
     End Sub
 
     ''' <summary>
-    ''' The ranking types are an entitlement: without them (the main app's default) nothing is offered and nothing asked
-    ''' for; a malformed entry ends the list and leaves nothing chosen, so Go asks for nothing either.
+    ''' Without ranking types nothing is offered and nothing asked for; a malformed entry ends the list and leaves
+    ''' nothing chosen, so Go asks for nothing either.
     ''' </summary>
     <Fact>
     Public Sub WithoutAWellFormedPermissionNoRankingIsOffered()

@@ -52,26 +52,23 @@ Public Class ImpactBySectorTests
 
     <Fact>
     Public Sub RefreshReloadsWithMovedPrices()
-        Dim main As frmMain = TestMarket.NewMain()
-        Dim widget As wcImpactBySector = main.AddImpactBySectorPage()
-        Dim grid As StockGridList = widget.oGridlist
-        Assert.True(TestMarket.Pump(Function() Me.Loaded(widget)))
-        Assert.Equal("1.8630", grid.TextMatrix(7, 2))
-
-        ' SCCC moves from 135.50 down to 131.00, as the feed moves prices.
-        Dim sccc As MarketService.Stock = TestMarket.Server.Market.FindStock("SCCC")
-        SyncLock TestMarket.Server.Market
-            sccc.Last -= 4.5
-        End SyncLock
+        Dim server As MarketService.MarketServer = TestMarket.StartServer()
         Try
+            Dim main As frmMain = TestMarket.NewMain()
+            main.ServiceUrl = server.Url
+            Dim widget As wcImpactBySector = main.AddImpactBySectorPage()
+            Dim grid As StockGridList = widget.oGridlist
+            Assert.True(TestMarket.Pump(Function() Me.Loaded(widget)))
+            Assert.Equal("1.8630", grid.TextMatrix(7, 2))
+
+            ' SCCC moves from 135.50 down to 131.00, as the feed moves prices.
+            server.Market.FindStock("SCCC").Last -= 4.5
             Raise(Part(Of Button)(widget, "btnRefresh"), "OnClick", EventArgs.Empty)
             Assert.True(TestMarket.Pump(Function() grid.TextMatrix(7, 2) <> "1.8630" AndAlso Part(Of Boolean)(widget, "FlagGetWS")))
             Assert.Equal("1.5944", grid.TextMatrix(7, 2))
             Assert.Equal(10, grid.Rows - 1)
         Finally
-            SyncLock TestMarket.Server.Market
-                sccc.Last += 4.5
-            End SyncLock
+            server.Stop()
         End Try
     End Sub
 

@@ -54,8 +54,8 @@ Public Class SectorIndexTests
         Assert.True(TestMarket.Pump(Function() grid.TextMatrix(4, 1) = "FOOD" AndAlso Part(Of Boolean)(widget, "FlagGetWS")))
         Assert.Equal("AGRI;BANK;FOOD;ENERG;ICT;;;", prjMainApp.My.MySettings.Default.SectorList)
 
-        ' Space moves the editor to the next row, ENERG's; an empty entry clears it.
-        widget.OnSpaceBar()
+        ' Space (the main app hands it on) moves the editor to the next row, ENERG's; an empty entry clears it.
+        Raise(main, "OnKeyDown", New KeyEventArgs(Keys.Space))
         Assert.Equal(grid.GetCellTop(5, 1), widget.ComboBox.Top)
         Assert.Equal("ENERG", widget.ComboBox.Text)
         Enter(widget.ComboBox, "")

@@ -44,6 +44,7 @@ Partial Class frmMain
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(1000, 700)
+        Me.KeyPreview = True
         Me.Controls.Add(Me.tcWidgets)
         Me.Controls.Add(Me.lstLog)
         Me.Name = "frmMain"

@@ -584,6 +584,20 @@ Public Class frmMain
         My.Settings(setting) = String.Join(";", items)
     End Sub
 
+    ''' <summary>
+    ''' The widgets' hotkeys: Space goes to OnSpaceBar and Esc to OnESC of the widget in front, where it has them (the
+    ''' widgets spell them in different cases).
+    ''' </summary>
+    Private Sub frmMain_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles MyBase.KeyDown
+        Dim name As String = If(e.KeyCode = Keys.Space, "OnSpaceBar", If(e.KeyCode = Keys.Escape, "OnESC", ""))
+        If name = "" OrElse Me.tcWidgets.SelectedTab Is Nothing Then Exit Sub
+        Dim widget As Control = Me.tcWidgets.SelectedTab.Controls(0)
+        Dim hotkey As Reflection.MethodInfo = widget.GetType().GetMethod(name, Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.IgnoreCase, Nothing, Type.EmptyTypes, Nothing)
+        If hotkey Is Nothing Then Exit Sub
+        hotkey.Invoke(widget, Nothing)
+        e.SuppressKeyPress = True
+    End Sub
+
     Private Sub frmMain_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         Me.LoadLists()
         Me.AddMostActiveByPeriodPage()

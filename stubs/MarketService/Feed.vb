@@ -68,11 +68,12 @@ Public Class Feed
         Dim time As String = Now.ToString("HH:mm:ss", CultureInfo.InvariantCulture)
         SyncLock Me._Market
             Dim s As Stock = Me._Market.Stocks(Me._Random.Next(Me._Market.Stocks.Count))
+            Dim before As Double = s.Last
             Dim volume As Double = Me.Trade(s)
-            lines.Add("LE," & String.Join(";", s.Symbol, Market.Fmt(s.Last), Market.Fmt(volume, 0), Market.Fmt(s.High), Market.Fmt(s.Low), "", time, "",
-                Market.Fmt(s.Open), Market.Fmt(s.Prev), Market.Fmt(s.Change()), Market.Fmt(s.PercentChange(), 3), "", "", "", Market.Fmt(s.Volume / BOARD_LOT, 0),
-                "", Market.Fmt(s.Value / 1000), If(s.Last >= s.Prev, "B", "S"), "", "", "", "", "", CStr(BOARD_LOT), "",
-                Market.Fmt(s.Ceiling), Market.Fmt(s.Floor), ""))
+            lines.Add(LeLine(s.Symbol, s.Last, volume, s.High, s.Low, s.Open, s.Prev, s.Volume, s.Value, s.Ceiling, s.Floor, time))
+            For Each w As XElement In Me._Market.Xml.Root.Elements("warrant").Where(Function(x) Market.Attr(x, "underlying") = s.Symbol)
+                lines.Add(Me.TradeWarrant(w, s.Last > before, time))
+            Next
             For Each g As Group In Me._Market.Indices.Where(Function(x) x.Members.Contains(s))
                 Select Case g.Symbol
                     Case "SET"
@@ -102,6 +103,35 @@ Public Class Feed
             End If
         End SyncLock
         Return lines
+    End Function
+
+    ''' <summary>
+    ''' The LE line of a trade: the symbol's prices, the trade's volume, its total volume in board lots and value in
+    ''' thousands, ceiling and floor.
+    ''' </summary>
+    Private Shared Function LeLine(ByVal symbol As String, ByVal last As Double, ByVal volume As Double, ByVal high As Double, ByVal low As Double,
+                                   ByVal open As Double, ByVal prev As Double, ByVal totalVolume As Double, ByVal totalValue As Double,
+                                   ByVal ceiling As Double, ByVal floor As Double, ByVal time As String) As String
+        Return "LE," & String.Join(";", symbol, Market.Fmt(last), Market.Fmt(volume, 0), Market.Fmt(high), Market.Fmt(low), "", time, "",
+            Market.Fmt(open), Market.Fmt(prev), Market.Fmt(last - prev), Market.Fmt(If(prev = 0, 0, (last - prev) / prev * 100), 3), "", "", "",
+            Market.Fmt(totalVolume / BOARD_LOT, 0), "", Market.Fmt(totalValue / 1000), If(last >= prev, "B", "S"), "", "", "", "", "",
+            CStr(BOARD_LOT), "", Market.Fmt(ceiling), Market.Fmt(floor), "")
+    End Function
+
+    ''' <summary>
+    ''' A trade of a warrant on the symbol just traded: one tick the way its underlying went (a put the other way), within
+    ''' its ceiling and floor. Its last and volume in market.xml move with it. Returns its LE line.
+    ''' </summary>
+    Private Function TradeWarrant(ByVal w As XElement, ByVal up As Boolean, ByVal time As String) As String
+        Dim last As Double = Market.Num(w, "last")
+        If Market.Attr(w, "type") = "P" Then up = Not up
+        If up AndAlso last + TickSize(last) <= Market.Num(w, "ceiling") Then last = Math.Round(last + TickSize(last), 2)
+        If Not up AndAlso last - TickSize(last - 0.001) >= Market.Num(w, "floor") Then last = Math.Round(last - TickSize(last - 0.001), 2)
+        Dim volume As Double = Me._Random.Next(1, 51) * BOARD_LOT
+        w.SetAttributeValue("last", Market.Fmt(last))
+        w.SetAttributeValue("volume", Market.Fmt(Market.Num(w, "volume") + volume, 0))
+        Return LeLine(Market.Attr(w, "symbol"), last, volume, 0, 0, 0, Market.Num(w, "prev"), Market.Num(w, "volume"), Market.Num(w, "volume") * last,
+                      Market.Num(w, "ceiling"), Market.Num(w, "floor"), time)
     End Function
 
     ''' <summary>

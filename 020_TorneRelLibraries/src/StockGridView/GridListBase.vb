@@ -8,7 +8,7 @@ Namespace StockGridView
 
         Friend Class GridCell
             Friend Text As String = ""
-            Friend ForeColor As Color = Color.Black
+            Friend ForeColor As Color = Color.White
             Friend BackColor As Color = Color.Empty
             Friend Align As Integer
             Friend Bold As Boolean
