@@ -64,7 +64,7 @@ Public Class BrowserTests
 
     <Fact>
     Public Sub TypedAddressLoadsWithHeadersAndBackForwardFollowTheHistory()
-        Dim main As New frmMain()
+        Dim main As frmMain = NewMainWithoutService()
         Dim browser As ucWebBrowserWebView2 = OpenBrowser(main, New Dictionary(Of String, String) From {{"X-Client", "market"}})
         Dim changes As New List(Of String)
         Dim content As String = ""
@@ -91,7 +91,7 @@ Public Class BrowserTests
 
     <Fact>
     Public Sub DocumentTextShowsAsAPage()
-        Dim main As New frmMain()
+        Dim main As frmMain = NewMainWithoutService()
         Dim browser As ucWebBrowserWebView2 = OpenBrowser(main)
         Dim content As String = ""
         browser.SetDocumentText("<html><head><title>Note</title></head><body><h1>Hello</h1>a &amp; b<script>x()</script></body></html>")
@@ -104,7 +104,7 @@ Public Class BrowserTests
 
     <Fact>
     Public Sub NewWindowLinksGoToTheHostInsteadOfLoading()
-        Dim main As New frmMain()
+        Dim main As frmMain = NewMainWithoutService()
         Dim browser As ucWebBrowserWebView2 = OpenBrowser(main)
         Dim opened As String = ""
         AddHandler browser.ClickOpenLinkNewWindow, Sub(url) opened = url
@@ -119,7 +119,7 @@ Public Class BrowserTests
 
     <Fact>
     Public Sub CookiesAreClearedByNameOrAll()
-        Dim main As New frmMain()
+        Dim main As frmMain = NewMainWithoutService()
         Dim browser As ucWebBrowserWebView2 = OpenBrowser(main)
         Dim content As String = ""
         AddHandler browser.NavigationCompleted, Sub(sender, e, text) content = text
@@ -143,7 +143,7 @@ Public Class BrowserTests
 
     <Fact>
     Public Sub PageMessagesRaiseMouseDownAndEnterOnlyWhenAllowed()
-        Dim main As New frmMain()
+        Dim main As frmMain = NewMainWithoutService()
         Dim browser As ucWebBrowserWebView2 = OpenBrowser(main)
         Dim raised As New List(Of String)
         AddHandler browser.WebMessageReceived, Sub(sender, e) raised.Add("message " & e.TryGetWebMessageAsString())
@@ -158,7 +158,7 @@ Public Class BrowserTests
 
     <Fact>
     Public Sub AnAddressWithoutSchemeGoesOverHttpsAndAFailureIsLogged()
-        Dim main As New frmMain()
+        Dim main As frmMain = NewMainWithoutService()
         Dim browser As ucWebBrowserWebView2 = OpenBrowser(main)
         browser.Navigate("example.com/a")
         Pump(Function() main.lstLog.Items.Cast(Of String)().Any(Function(line) line.Contains("NavigationFailed")))

@@ -40,7 +40,7 @@ Public Class SmartGridTests
 
     <Fact>
     Public Sub BuildsTheExampleGridAndLaysItOutBelowAndRightOfTheHeaderBox()
-        Using main As New frmMain()
+        Using main As frmMain = NewMainWithoutService()
             Dim grid As SmartGrid = OpenGrid(main)
             Dim t As GridTable = Table(grid)
             Assert.Equal(4, grid.Rows)
@@ -67,7 +67,7 @@ Public Class SmartGridTests
 
     <Fact>
     Public Sub EditingACellInPlaceReportsTheTextOnEnter()
-        Using main As New frmMain()
+        Using main As frmMain = NewMainWithoutService()
             Dim grid As SmartGrid = OpenGrid(main)
             Dim cell As GridCell = Table(grid).Rows(2).Items(0)
             ClickCell(grid, cell)
@@ -88,7 +88,7 @@ Public Class SmartGridTests
 
     <Fact>
     Public Sub EditorOpensOnlyWhereColumnAndRowAllowItWithTheColumnsList()
-        Using main As New frmMain()
+        Using main As frmMain = NewMainWithoutService()
             Dim grid As SmartGrid = OpenGrid(main)
             Dim t As GridTable = Table(grid)
             grid.RowAllowEditCellText = 3
@@ -107,7 +107,7 @@ Public Class SmartGridTests
 
     <Fact>
     Public Sub DraggingAColumnEdgeResizesItAndMovesTheColumnsAfterIt()
-        Using main As New frmMain()
+        Using main As frmMain = NewMainWithoutService()
             Dim grid As SmartGrid = OpenGrid(main)
             Dim t As GridTable = Table(grid)
             Dim edge As Integer = t.Columns(0).Rect.Right
@@ -137,7 +137,7 @@ Public Class SmartGridTests
 
     <Fact>
     Public Sub HitTestingFollowsTheScrollOffsetAndLeavesOutTheHeaderBands()
-        Using main As New frmMain()
+        Using main As frmMain = NewMainWithoutService()
             Dim grid As SmartGrid = OpenGrid(main)
             Dim t As GridTable = Table(grid)
 
@@ -163,7 +163,7 @@ Public Class SmartGridTests
     End Sub
     <Fact>
     Public Sub AClickOutsideTheTableClosesTheEditorAndFullRowSelectPaintsTheRowWithoutOne()
-        Using main As New frmMain()
+        Using main As frmMain = NewMainWithoutService()
             Dim grid As SmartGrid = OpenGrid(main)
             Dim t As GridTable = Table(grid)
             ClickCell(grid, t.Rows(3).Items(3))

@@ -35,6 +35,12 @@ Public Module TestMarket
         Return main
     End Function
 
+    ''' <summary>A main form whose service and feed answer nothing, for the library controls' pages: the other pages of
+    ''' a shown form would keep asking the test market.</summary>
+    Public Function NewMainWithoutService() As prjMainApp.frmMain
+        Return New prjMainApp.frmMain With {.ServiceUrl = "http://127.0.0.1:9/Service.asmx", .FeedUrl = ""}
+    End Function
+
     ''' <summary>Runs the message loop until the condition holds (True) or the time is up (False).</summary>
     Public Function Pump(ByVal condition As Func(Of Boolean), Optional ByVal timeoutMs As Integer = 10000) As Boolean
         Dim watch As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
