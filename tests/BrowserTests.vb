@@ -38,14 +38,6 @@ Public Class BrowserTests
         Return address
     End Function
 
-    Private Shared Sub Pump(ByVal done As Func(Of Boolean))
-        Dim until As DateTime = Now.AddSeconds(10)
-        Do While Not done() AndAlso Now < until
-            Application.DoEvents()
-            Thread.Sleep(10)
-        Loop
-    End Sub
-
     ' The browser page as the main app adds it, shown in the main window, once it shows its first page.
     Private Shared Function OpenBrowser(ByVal main As frmMain, Optional ByVal headers As Dictionary(Of String, String) = Nothing) As ucWebBrowserWebView2
         Dim browser As ucWebBrowserWebView2 = main.AddBrowserPage()

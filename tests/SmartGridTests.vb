@@ -1,18 +1,9 @@
 Imports System.Drawing
 Imports System.Reflection
-Imports System.Threading
 Imports prjMainApp
 Imports TorneRel.Windows.Forms.SmartGrid
 
 Public Class SmartGridTests
-
-    Private Shared Sub Pump(ByVal done As Func(Of Boolean))
-        Dim until As DateTime = Now.AddSeconds(10)
-        Do While Not done() AndAlso Now < until
-            Application.DoEvents()
-            Thread.Sleep(10)
-        Loop
-    End Sub
 
     ' The example page as the main app adds it, shown, so the grid has loaded and been built.
     Private Shared Function OpenGrid(ByVal main As frmMain) As SmartGrid
