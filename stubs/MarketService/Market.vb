@@ -22,15 +22,6 @@ Public Class Stock
     Public Value As Double
     Public Shares As Double
     Public Xml As XElement
-
-    Public Function Change() As Double
-        Return Me.Last - Me.Prev
-    End Function
-
-    Public Function PercentChange() As Double
-        If Me.Prev = 0 Then Return 0
-        Return Me.Change() / Me.Prev * 100
-    End Function
 End Class
 
 ''' <summary>
