@@ -43,6 +43,8 @@ Public Class BrowserTests
         Dim browser As ucWebBrowserWebView2 = main.AddBrowserPage()
         If headers IsNot Nothing Then browser.CustomHeaders = headers
         main.Show()
+        ' The other pages' first requests fail at once (no service): their replies are handled here, not in a later test.
+        TestMarket.Pump(Function() False, 1000)
         main.tcWidgets.SelectedTab = CType(browser.Parent, TabPage)
         Pump(Function() browser.Url = "about:blank")
         Assert.Equal("about:blank", browser.Url)

@@ -9,6 +9,8 @@ Public Class SmartGridTests
     Private Shared Function OpenGrid(ByVal main As frmMain) As SmartGrid
         Dim grid As SmartGrid = main.AddSmartGridPage()
         main.Show()
+        ' The other pages' first requests fail at once (no service): their replies are handled here, not in a later test.
+        TestMarket.Pump(Function() False, 1000)
         main.tcWidgets.SelectedTab = DirectCast(grid.Parent, TabPage)
         Pump(Function() grid.Columns > 0)
         Assert.Equal(4, grid.Columns)
