@@ -1,45 +1,5 @@
 Imports System.Drawing
-Imports System.Reflection
 Imports prjMainApp
-
-''' <summary>
-''' Drives a hosted widget as a user does: the control's own On* event methods, its private grids read back.
-''' </summary>
-Friend Module Drive
-    Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
-
-    ''' <summary>A member of the widget the designer or the code keeps private (a grid, a button, a timer).</summary>
-    Public Function Part(Of T)(ByVal widget As Object, ByVal name As String) As T
-        Dim type As Type = widget.GetType()
-        Dim p As PropertyInfo = type.GetProperty(name, Flags)
-        If p IsNot Nothing Then Return CType(p.GetValue(widget), T)
-        Return CType(type.GetField(name, Flags).GetValue(widget), T)
-    End Function
-
-    ''' <summary>Calls the control's OnXxx, as the message loop does for a user's key or click.</summary>
-    Public Sub Raise(ByVal control As Control, ByVal method As String, ByVal e As EventArgs)
-        GetType(Control).GetMethod(method, Flags, Nothing, New Type() {e.GetType()}, Nothing).Invoke(control, New Object() {e})
-    End Sub
-
-    ''' <summary>Types text into the combo and presses Enter.</summary>
-    Public Sub Enter(ByVal combo As ComboBox, ByVal text As String)
-        combo.Text = text
-        Raise(combo, "OnKeyDown", New KeyEventArgs(Keys.Enter))
-        Raise(combo, "OnKeyPress", New KeyPressEventArgs(ChrW(13)))
-    End Sub
-
-    ''' <summary>Presses the left or right button on the middle of a cell of the grid painted on the picture box.</summary>
-    Public Function Press(ByVal box As PictureBox, ByVal grid As clsGridList.clsGridList, ByVal row As Integer, ByVal col As Integer,
-                          Optional ByVal button As MouseButtons = MouseButtons.Left) As MouseEventArgs
-        Dim e As New MouseEventArgs(button, 1, grid.GetCellLeft(row, col) + 5, grid.GetCellTop(row, col) + grid.RowHeight \ 2, 0)
-        Raise(box, "OnMouseDown", e)
-        Return e
-    End Function
-
-    Public Function Logged(ByVal main As frmMain, ByVal text As String) As Boolean
-        Return main.lstLog.Items.Cast(Of String)().Any(Function(l) l.Contains(text))
-    End Function
-End Module
 
 Public Class ForecastTests
     ''' <summary>The forecast page of a new main app with PTT loaded by typing it and pressing Enter.</summary>

@@ -13,16 +13,12 @@ Public Class Form246Tests
         Return widget
     End Function
 
-    Private Function Column(ByVal grid As StockGridList, ByVal col As Integer) As String()
-        Return Enumerable.Range(1, grid.Rows).Select(Function(r) grid.TextMatrix(r, col)).ToArray()
-    End Function
-
     <Fact>
     Public Sub SymbolAndEnterListsItsFilingsNewestFirst()
         Dim main As frmMain = TestMarket.NewMain()
         Dim grid As StockGridList = Part(Of StockGridList)(Me.LoadSymbol(main, "ptt"), "oGridlist")
 
-        Assert.Equal({"2024-03-12", "2024-01-08", "2023-11-20", "2023-09-04"}, Me.Column(grid, 1))
+        Assert.Equal({"2024-03-12", "2024-01-08", "2023-11-20", "2023-09-04"}, Column(grid, 1))
         Assert.Equal({"2024-03-12", "Ministry of Finance", "จำหน่าย", "0.15", "51.11"},
                      Enumerable.Range(1, 5).Select(Function(c) grid.TextMatrix(1, c)).ToArray())
         Assert.Equal({"Thai NVDR Co., Ltd.", "ได้มา", "0.42", "5.03"},
@@ -67,13 +63,13 @@ Public Class Form246Tests
 
         ' % held sorts as numbers (2.17 below 51.11), the person as text, the date as dates.
         Me.ClickHeader(widget, grid, 5)
-        Assert.Equal({"2.17", "5.03", "6.38", "51.11"}, Me.Column(grid, 5))
+        Assert.Equal({"2.17", "5.03", "6.38", "51.11"}, Column(grid, 5))
         Me.ClickHeader(widget, grid, 5)
-        Assert.Equal({"51.11", "6.38", "5.03", "2.17"}, Me.Column(grid, 5))
+        Assert.Equal({"51.11", "6.38", "5.03", "2.17"}, Column(grid, 5))
         Me.ClickHeader(widget, grid, 2)
-        Assert.Equal({"Ministry of Finance", "Social Security Office", "Thai NVDR Co., Ltd.", "Vayupak Fund 1"}, Me.Column(grid, 2))
+        Assert.Equal({"Ministry of Finance", "Social Security Office", "Thai NVDR Co., Ltd.", "Vayupak Fund 1"}, Column(grid, 2))
         Me.ClickHeader(widget, grid, 1)
-        Assert.Equal({"2023-09-04", "2023-11-20", "2024-01-08", "2024-03-12"}, Me.Column(grid, 1))
+        Assert.Equal({"2023-09-04", "2023-11-20", "2024-01-08", "2024-03-12"}, Column(grid, 1))
     End Sub
 
     <Fact>

@@ -35,10 +35,6 @@ Public Class FundamentalRankingTests
         Me.WaitLoaded(main, widget)
     End Sub
 
-    Private Function Row(ByVal grid As StockGridList, ByVal r As Integer) As String()
-        Return Enumerable.Range(1, 6).Select(Function(c) grid.TextMatrix(r, c)).ToArray()
-    End Function
-
     Private Function TopFive(ByVal widget As ucFundamantalRanking) As String()
         Return Part(Of ArrayList)(widget, "dataListSymbol").Cast(Of clsSymbol)().Select(Function(s) s.Symbol & " " & s.FullNameSymbo).ToArray()
     End Function
@@ -51,7 +47,7 @@ Public Class FundamentalRankingTests
         ' The first load: the first type and period; the first group is the "Market" heading, which the widget sends as SET.
         Assert.Equal("Net Profit", widget.cmbRankingType.Text)
         Assert.Equal({"Prev(3M)", "Last(3M)"}, {grid.TextMatrix(1, 3), grid.TextMatrix(1, 4)})
-        Assert.Equal({" 1", " CPALL", "4,382.00", "5,587.00", "27.50", "2023-12-31"}, Me.Row(grid, 2))
+        Assert.Equal({" 1", " CPALL", "4,382.00", "5,587.00", "27.50", "2023-12-31"}, Row(grid, 2, 6))
         Assert.Equal(" PTT", grid.TextMatrix(6, 2))
         Assert.Equal(Color.Red, grid.ForeColorMatrix(6, 5))
         Assert.Equal({"CPALL CP All", "AOT Airports of Thailand", "ADVANC Advanced Info Service", "KBANK Kasikornbank", "PTT PTT"}, Me.TopFive(widget))
@@ -59,7 +55,7 @@ Public Class FundamentalRankingTests
         widget.cmdPriodType.SelectedItem = "12M"
         widget.cmdSelectGroupType.SelectedItem = "     ENERG"
         Me.Go(main, widget)
-        Assert.Equal({" 1", " PTT", "8,200.10", "20,800.60", "153.66", "2023-12-31"}, Me.Row(grid, 2))
+        Assert.Equal({" 1", " PTT", "8,200.10", "20,800.60", "153.66", "2023-12-31"}, Row(grid, 2, 6))
         Assert.Equal(2, grid.Rows)
         Assert.Equal("Last(12M)", grid.TextMatrix(1, 4))
         Assert.Equal({"PTT PTT"}, Me.TopFive(widget))
@@ -81,7 +77,7 @@ Public Class FundamentalRankingTests
         Assert.Equal({"6M", "12M"}, widget.cmdPriodType.Items.Cast(Of String)().ToArray())
         Assert.Equal("6M", widget.cmdPriodType.SelectedItem)
         Me.Go(main, widget)
-        Assert.Equal({" 1", " CPALL", "0.46", "0.62", "36.40", "2023-12-31"}, Me.Row(widget.oGridList, 2))
+        Assert.Equal({" 1", " CPALL", "0.46", "0.62", "36.40", "2023-12-31"}, Row(widget.oGridList, 2, 6))
         Assert.Equal("Prev(6M)", widget.oGridList.TextMatrix(1, 3))
     End Sub
 

@@ -53,6 +53,7 @@ Public Class FundamentalTests
         Raise(Part(Of Button)(widget, "btnView246"), "OnClick", EventArgs.Empty)
         Assert.Same(form246.Parent, main.tcWidgets.SelectedTab)
         Assert.Equal("PTT", form246.SymbolList)
+        Assert.True(TestMarket.Pump(Function() Part(Of TorneRel.Libraries.StockGridView.StockGridList)(form246, "oGridlist").TextMatrix(1, 1) = "2024-03-12"))
     End Sub
 
     <Fact>

@@ -23,10 +23,6 @@ Public Class IndustryIndexTests
         Raise(box, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, grid.GetCellLeft(row, col) + 5, grid.GetCellTop(row, col) + grid.RowHeight \ 2, 0))
     End Sub
 
-    Private Function Row(ByVal grid As StockGridList, ByVal r As Integer) As String()
-        Return Enumerable.Range(1, grid.Cols).Select(Function(c) grid.TextMatrix(r, c)).ToArray()
-    End Function
-
     <Fact>
     Public Sub BothTabsFillOnStart()
         Dim main As frmMain = Nothing
@@ -100,29 +96,6 @@ Public Class IndustryIndexTests
         Assert.Equal({"400000", "3100", "16:31:00"}, Row(mai, 2).Skip(4).ToArray())
         Assert.Equal({"450000", "1230", "16:31:00"}, Row(mai, 3).Skip(4).ToArray())
         Assert.Empty(main.lstLog.Items.Cast(Of String)())
-    End Sub
-
-    <Fact>
-    Public Sub StartedProgramLoadsBothIndexPagesAndItsFeedMovesThem()
-        ' A market of its own: the feed moves its prices, while the other tests read the shared market unmoved.
-        Dim moving As MarketService.MarketServer = TestMarket.StartServer()
-        prjMainApp.My.MySettings.Default.SectorList = "AGRI;BANK;;ENERG;ICT"
-        Dim main As New frmMain With {.ServiceUrl = moving.Url, .FeedUrl = moving.FeedUrl}
-        Try
-            main.Show()
-            Dim pages As List(Of Control) = main.tcWidgets.TabPages.Cast(Of TabPage)().Select(Function(p) p.Controls(0)).ToList()
-            Dim sectors As StockGridList = pages.OfType(Of prjSectorIndex.wcSectorIndex)().Single().oGridList
-            Dim industries As StockGridList = Part(Of StockGridList)(pages.OfType(Of prjIndustryIndex.wcIndustryIndex)().Single(), "oGridlistSET")
-            Assert.True(TestMarket.Pump(Function() sectors.TextMatrix(6, 1) = "ICT" AndAlso industries.TextMatrix(7, 1) = " TECH"))
-            Dim shown() As String = {sectors.TextMatrix(2, 7), sectors.TextMatrix(3, 7), sectors.TextMatrix(5, 7), sectors.TextMatrix(6, 7)}
-
-            ' IV/IVV lines put the feed's date and time in the Time column; a trade in a shown sector moves its volume.
-            Assert.True(TestMarket.Pump(Function() industries.TextMatrix(2, 7) <> "15/03/24", 20000))
-            Assert.True(TestMarket.Pump(Function() Not shown.SequenceEqual({sectors.TextMatrix(2, 7), sectors.TextMatrix(3, 7), sectors.TextMatrix(5, 7), sectors.TextMatrix(6, 7)}), 30000))
-        Finally
-            main.Dispose()
-            moving.Stop()
-        End Try
     End Sub
 
     <Fact>

@@ -19,10 +19,6 @@ Public Class MarketInfoTests
         Return widget
     End Function
 
-    Private Function Row(ByVal widget As wcMarketInfo, ByVal r As Integer) As String()
-        Return Enumerable.Range(1, 3).Select(Function(c) widget.oGridlist.TextMatrix(r, c)).ToArray()
-    End Function
-
     Private Function TabTexts(ByVal widget As wcMarketInfo) As String()
         Return Part(Of TabControl)(widget, "tcMarketInfo").TabPages.Cast(Of TabPage)().Select(Function(p) p.Text).ToArray()
     End Function
@@ -41,17 +37,17 @@ Public Class MarketInfoTests
 
         Assert.Equal({"SET", "SET50", "SET100", "MAI", "SETHD", "SSET", "SETCLMV", "SETTHSI", "SETWB", "SET50FF", "SET100FF"}, TabTexts(widget))
         Assert.Equal(143, widget.oGridlist.Rows)
-        Assert.Equal({"1,392.95", "2.43", "0.17"}, Row(widget, 3))
-        Assert.Equal({"1,390.52", "1,391.14", "1,422.56"}, Row(widget, 5))
-        Assert.Equal({"254,723", "32,041.12", "458,500"}, Row(widget, 9))
-        Assert.Equal({"9", "", "129,600"}, Row(widget, 11))
-        Assert.Equal({"N/A", "", "N/A"}, Row(widget, 12))
+        Assert.Equal({"1,392.95", "2.43", "0.17"}, Row(widget.oGridlist, 3, 3))
+        Assert.Equal({"1,390.52", "1,391.14", "1,422.56"}, Row(widget.oGridlist, 5, 3))
+        Assert.Equal({"254,723", "32,041.12", "458,500"}, Row(widget.oGridlist, 9, 3))
+        Assert.Equal({"9", "", "129,600"}, Row(widget.oGridlist, 11, 3))
+        Assert.Equal({"N/A", "", "N/A"}, Row(widget.oGridlist, 12, 3))
         Assert.Equal(Color.Lime, widget.oGridlist.ForeColorMatrix(3, 1))
         ' SET50 and SET100 change from their previous close; mai, SETHD, sSET, SETCLMV, SETTHSI and the optional blocks.
-        Assert.Equal({"882.11", "1.97", "0.22"}, Row(widget, 16))
-        Assert.Equal({"1,955.78", "3.41", "0.17"}, Row(widget, 29))
-        Assert.Equal({"424.75", "3.12", "0.74"}, Row(widget, 42))
-        Assert.Equal({"901.09", "-11.26", "-1.23"}, Row(widget, 68))
+        Assert.Equal({"882.11", "1.97", "0.22"}, Row(widget.oGridlist, 16, 3))
+        Assert.Equal({"1,955.78", "3.41", "0.17"}, Row(widget.oGridlist, 29, 3))
+        Assert.Equal({"424.75", "3.12", "0.74"}, Row(widget.oGridlist, 42, 3))
+        Assert.Equal({"901.09", "-11.26", "-1.23"}, Row(widget.oGridlist, 68, 3))
         Assert.Equal({"SETWB", "SET50FF", "SET100FF"}, {105, 118, 131}.Select(Function(r) widget.oGridlist.TextMatrix(r, 1)).ToArray())
         Assert.Equal({"691.73", "886.38", "1,964.48"}, {107, 120, 133}.Select(Function(r) widget.oGridlist.TextMatrix(r, 1)).ToArray())
         Assert.Equal({"9", "N/A", "16"}, {141, 142, 143}.Select(Function(r) widget.oGridlist.TextMatrix(r, 1)).ToArray())
@@ -81,20 +77,20 @@ Public Class MarketInfoTests
         Dim flashing As IList = Part(Of IList)(widget.oGridlist, "m_FlashCells")
 
         widget.DataIn("IU,1380.40;-10.12;-0.73;260000;470000000;33000000;8;1;16;120000000;1000000;349000000;16:31:00;;;;")
-        Assert.Equal({"1,380.40", "-10.12", "-0.73"}, Row(widget, 3))
-        Assert.Equal({"260,000", "33,000.00", "470,000"}, Row(widget, 9))
-        Assert.Equal({"1", "", "1,000"}, Row(widget, 12))
+        Assert.Equal({"1,380.40", "-10.12", "-0.73"}, Row(widget.oGridlist, 3, 3))
+        Assert.Equal({"260,000", "33,000.00", "470,000"}, Row(widget.oGridlist, 9, 3))
+        Assert.Equal({"1", "", "1,000"}, Row(widget.oGridlist, 12, 3))
         Assert.Equal(Color.Red, widget.oGridlist.ForeColorMatrix(3, 1))
         Assert.Equal(1, flashing.Count)
 
         widget.DataIn("MIU,430.00;8.37;1.99;4100;1500000;13500000;5;1;1;1200000;100000;200000;16:31:00;;;")
-        Assert.Equal({"430.00", "8.37", "1.99"}, Row(widget, 42))
-        Assert.Equal({"421.63", "421.27", "432.08"}, Row(widget, 44))
+        Assert.Equal({"430.00", "8.37", "1.99"}, Row(widget.oGridlist, 42, 3))
+        Assert.Equal({"421.63", "421.27", "432.08"}, Row(widget.oGridlist, 44, 3))
 
         widget.DataIn("IS,A;95;905.00;24.86;2.82;200000;400000000;31000000;12;0;8;130000000;0;270000000;16:31:00;;;")
         widget.DataIn("IS,A;80;1950.00;-11.05;-0.56;250000;450000000;32000000;9;0;16;120000000;0;330000000;16:31:00;;;")
-        Assert.Equal({"905.00", "24.86", "2.82"}, Row(widget, 16))
-        Assert.Equal({"1,950.00", "-11.05", "-0.56"}, Row(widget, 133))
+        Assert.Equal({"905.00", "24.86", "2.82"}, Row(widget.oGridlist, 16, 3))
+        Assert.Equal({"1,950.00", "-11.05", "-0.56"}, Row(widget.oGridlist, 133, 3))
         Assert.Equal(4, flashing.Count)
         Assert.Empty(main.lstLog.Items.Cast(Of String)())
     End Sub
@@ -106,7 +102,7 @@ Public Class MarketInfoTests
         Try
             Dim main As frmMain = Nothing
             Dim widget As wcMarketInfo = Me.LoadPage(main, server)
-            Assert.Equal({"0.00", "0.00", "0.00"}, Row(widget, 3))
+            Assert.Equal({"0.00", "0.00", "0.00"}, Row(widget.oGridlist, 3, 3))
             Assert.Equal("Market Info ", main.tcWidgets.TabPages(0).Text)
             Assert.Empty(main.lstLog.Items.Cast(Of String)())
         Finally

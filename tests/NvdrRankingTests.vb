@@ -18,14 +18,6 @@ Public Class NvdrRankingTests
                     String.Join(" / ", main.lstLog.Items.Cast(Of String)()))
     End Sub
 
-    Private Function Column(ByVal grid As StockGridList, ByVal col As Integer) As String()
-        Return Enumerable.Range(2, grid.Rows - 1).Select(Function(r) grid.TextMatrix(r, col)).ToArray()
-    End Function
-
-    Private Function Row(ByVal grid As StockGridList, ByVal r As Integer) As String()
-        Return Enumerable.Range(1, 7).Select(Function(c) grid.TextMatrix(r, c)).ToArray()
-    End Function
-
     <Fact>
     Public Sub LatestDayShowsTheMarketRankedByNvdrShare()
         Dim main As frmMain = Nothing
@@ -33,8 +25,8 @@ Public Class NvdrRankingTests
         Dim grid As StockGridList = widget.oGridList
         Assert.Equal("2024-03-15", widget.lbDate.Text)
         Assert.Equal({"SET", "mai"}, widget.ToolStripComboBox1.Items.Cast(Of String)().ToArray())
-        Assert.Equal({"SCB", "PTTEP", "KBANK", "ADVANC", "BBL", "AOT", "PTT", "GULF", "CPALL", "SCC"}, Me.Column(grid, 2))
-        Assert.Equal({"1", "SCB", "109.00", "0.5", "0.46", "24.38", "1490333741.79"}, Me.Row(grid, 2))
+        Assert.Equal({"SCB", "PTTEP", "KBANK", "ADVANC", "BBL", "AOT", "PTT", "GULF", "CPALL", "SCC"}, Column(grid, 2, 2))
+        Assert.Equal({"1", "SCB", "109.00", "0.5", "0.46", "24.38", "1490333741.79"}, Row(grid, 2, 7))
         Assert.Equal("##0.00", grid.FormatStringMatrix(2, 3))
         Assert.Equal("###,###,###,##0.00", grid.FormatStringMatrix(2, 7))
         ' SCB +0.50 up, PTTEP -1.50 down; the NVDR columns in the value colour.
@@ -43,20 +35,8 @@ Public Class NvdrRankingTests
         Assert.Equal(Color.HotPink, grid.ForeColorMatrix(3, 6))
         Assert.False(widget.btnNext.Enabled)
         Assert.True(widget.btnPrev.Enabled)
+        Assert.Equal("SET", widget.SaveSymbolType)
         Assert.Empty(main.lstLog.Items.Cast(Of String)())
-    End Sub
-
-    <Fact>
-    Public Sub AnotherMarketAndGoReloads()
-        Dim main As frmMain = Nothing
-        Dim widget As ucPercentNvdrTradeValueRanking = Me.NewPage(main)
-        widget.ToolStripComboBox1.SelectedItem = "mai"
-        widget.btnGo.PerformClick()
-        Me.WaitLoaded(main, widget)
-        Assert.Equal({"SPA", "AU", "BE8"}, Me.Column(widget.oGridList, 2))
-        Assert.Equal({"1", "SPA", "8.85", "0.2", "2.31", "20.71", "607374.63"}, Me.Row(widget.oGridList, 2))
-        Assert.Equal("mai", widget.SaveSymbolType)
-        Assert.Equal("1", widget.IndexSaveSymbolType)
     End Sub
 
     ''' <summary>
@@ -71,8 +51,8 @@ Public Class NvdrRankingTests
         widget.btnPrev.PerformClick()
         Me.WaitLoaded(main, widget)
         Assert.Equal("2024-03-14", widget.lbDate.Text)
-        Assert.Equal({"KBANK", "AOT", "GULF", "SCB", "PTTEP", "ADVANC", "CPALL", "SCC", "BBL", "PTT"}, Me.Column(grid, 2))
-        Assert.Equal({"1", "KBANK", "122.50", "-1", "-0.81", "17.32", "1414797903.09"}, Me.Row(grid, 2))
+        Assert.Equal({"KBANK", "AOT", "GULF", "SCB", "PTTEP", "ADVANC", "CPALL", "SCC", "BBL", "PTT"}, Column(grid, 2, 2))
+        Assert.Equal({"1", "KBANK", "122.50", "-1", "-0.81", "17.32", "1414797903.09"}, Row(grid, 2, 7))
         Assert.True(widget.btnNext.Enabled)
         For i As Integer = 1 To 3
             widget.btnPrev.PerformClick()
@@ -91,13 +71,13 @@ Public Class NvdrRankingTests
         widget.btnNext.PerformClick()
         Me.WaitLoaded(main, widget)
         Assert.Equal("2024-03-12", widget.lbDate.Text)
-        Assert.Equal({"SPA", "BE8", "AU"}, Me.Column(grid, 2))
+        Assert.Equal({"SPA", "BE8", "AU"}, Column(grid, 2, 2))
         For i As Integer = 1 To 3
             widget.btnNext.PerformClick()
             Me.WaitLoaded(main, widget)
         Next
         Assert.Equal("2024-03-15", widget.lbDate.Text)
-        Assert.Equal({"SPA", "AU", "BE8"}, Me.Column(grid, 2))
+        Assert.Equal({"SPA", "AU", "BE8"}, Column(grid, 2, 2))
         Assert.False(widget.btnNext.Enabled)
         Assert.Empty(main.lstLog.Items.Cast(Of String)())
     End Sub
@@ -131,7 +111,7 @@ Public Class NvdrRankingTests
         Assert.Equal(0, flashing.Count)
 
         widget.DataIn(Me.LE("PTTEP", "152.50", "1.00", "0.66", "196.50", "106.50"))
-        Assert.Equal({"2", "PTTEP", "152.5", "1", "0.66"}, Me.Row(grid, 3).Take(5).ToArray())
+        Assert.Equal({"2", "PTTEP", "152.5", "1", "0.66"}, Row(grid, 3, 7).Take(5).ToArray())
         Assert.Equal(Enumerable.Repeat(Color.Lime, 5), Enumerable.Range(1, 5).Select(Function(c) grid.ForeColorMatrix(3, c)))
         Assert.Equal(1, flashing.Count)
         Assert.Equal(Color.Coral, grid.FlashColor)

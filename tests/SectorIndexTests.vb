@@ -25,10 +25,6 @@ Public Class SectorIndexTests
         Return e
     End Function
 
-    Private Function Row(ByVal grid As StockGridList, ByVal r As Integer) As String()
-        Return Enumerable.Range(1, grid.Cols).Select(Function(c) grid.TextMatrix(r, c)).ToArray()
-    End Function
-
     <Fact>
     Public Sub SavedListLoadsOnStartWithItsEmptySlot()
         Dim main As frmMain = Nothing

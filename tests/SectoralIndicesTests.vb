@@ -17,14 +17,6 @@ Public Class SectoralIndicesTests
         Return Part(Of clsGridList.clsGridList)(widget, "oGridlist" & name)
     End Function
 
-    Private Function Row(ByVal grid As clsGridList.clsGridList, ByVal r As Integer) As String()
-        Return Enumerable.Range(1, grid.Cols).Select(Function(c) grid.TextMatrix(r, c)).ToArray()
-    End Function
-
-    Private Function Column(ByVal grid As clsGridList.clsGridList, ByVal c As Integer) As String()
-        Return Enumerable.Range(3, grid.Rows - 2).Select(Function(r) grid.TextMatrix(r, c)).ToArray()
-    End Function
-
     ''' <summary>A market service of its own with sectors S11 to S25 added after the ten of market.xml.</summary>
     Private Function ServerWith25Sectors() As MarketServer
         Dim server As MarketServer = TestMarket.StartServer()
@@ -49,11 +41,11 @@ Public Class SectoralIndicesTests
         Assert.Equal(Color.Lime, top.ForeColorMatrix(3, 1))
         ' All ten sectors of the market, the last one too, on page 1.
         Assert.Equal({"AGRI", "FOOD", "BANK", "FIN", "PROP", "CONMAT", "ENERG", "COMM", "TRANS", "ICT"},
-                     Column(Me.Grid(widget, "Sector"), 1).Take(10).ToArray())
+                     Column(Me.Grid(widget, "Sector"), 1, 3).Take(10).ToArray())
         Assert.Equal({"BANK", "371.09", "369.78", "-1.31", "-0.35", "378.27", "363.74", "90700000", "11242025"}, Row(Me.Grid(widget, "Sector"), 5))
-        Assert.Equal({"BANK", "CONMAT", "ENERG", "ICT", "FOOD"}, Column(Me.Grid(widget, "MostValue"), 1))
+        Assert.Equal({"BANK", "CONMAT", "ENERG", "ICT", "FOOD"}, Column(Me.Grid(widget, "MostValue"), 1, 3))
         Assert.Equal(Color.Red, Me.Grid(widget, "MostValue").ForeColorMatrix(3, 1))
-        Assert.Equal({"CONMAT", "ICT", "PROP", "ENERG", ""}, Column(Me.Grid(widget, "Gainer"), 1))
+        Assert.Equal({"CONMAT", "ICT", "PROP", "ENERG", ""}, Column(Me.Grid(widget, "Gainer"), 1, 3))
         Assert.Equal({"FOOD", "9873.28", "-239.49", "-2.37"}, Row(Me.Grid(widget, "Loser"), 3))
         Assert.False(Part(Of Button)(widget, "btnAfter").Enabled)
         Assert.Empty(main.lstLog.Items.Cast(Of String)())
@@ -69,7 +61,7 @@ Public Class SectoralIndicesTests
             Me.Click(widget, "btnRefresh")
             Assert.True(TestMarket.Pump(Function() Me.Grid(widget, "Sector").TextMatrix(5, 3) <> "369.78" AndAlso Part(Of Button)(widget, "btnRefresh").Enabled))
             Assert.Equal({"BANK", "371.09", "375.46", "4.37", "1.18"}, Row(Me.Grid(widget, "Sector"), 5).Take(5).ToArray())
-            Assert.Equal({"CONMAT", "ICT", "PROP", "BANK", "ENERG"}, Column(Me.Grid(widget, "Gainer"), 1))
+            Assert.Equal({"CONMAT", "ICT", "PROP", "BANK", "ENERG"}, Column(Me.Grid(widget, "Gainer"), 1, 3))
         Finally
             server.Stop()
         End Try
@@ -82,12 +74,12 @@ Public Class SectoralIndicesTests
             Dim main As frmMain = Nothing
             Dim widget As wcSectoralIndices = Me.LoadPage(main, server)
             Dim sectors As clsGridList.clsGridList = Me.Grid(widget, "Sector")
-            Assert.Equal(20, Column(sectors, 1).Length)
+            Assert.Equal(20, Column(sectors, 1, 3).Length)
             Assert.Equal({"AGRI", "S20"}, {sectors.TextMatrix(3, 1), sectors.TextMatrix(22, 1)})
             Assert.True(Part(Of Button)(widget, "btnAfter").Enabled)
 
             Me.Click(widget, "btnAfter")
-            Assert.Equal({"S21", "S22", "S23", "S24", "S25", "", ""}, Column(sectors, 1).Take(7).ToArray())
+            Assert.Equal({"S21", "S22", "S23", "S24", "S25", "", ""}, Column(sectors, 1, 3).Take(7).ToArray())
             Assert.Equal({"S21", "121", "121", "0", "0"}, Row(sectors, 3).Take(5).ToArray())
             Assert.True(Part(Of Button)(widget, "btnPrev").Enabled)
             Assert.False(Part(Of Button)(widget, "btnAfter").Enabled)

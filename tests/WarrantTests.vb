@@ -39,10 +39,6 @@ Public Class WarrantTests
         Raise(widget.PictureBox, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, grid.GetCellLeft(row, col) + 5, grid.GetCellTop(row, col) + grid.RowHeight \ 2, 0))
     End Sub
 
-    Private Function Column(ByVal grid As StockGridList, ByVal col As Integer) As String()
-        Return Enumerable.Range(1, 25).Select(Function(r) grid.TextMatrix(r, col)).ToArray()
-    End Function
-
     ''' <summary>An LE line as the feed sends it (29 fields: board lot, ceiling and floor near the end).</summary>
     Private Function LeLine(ByVal symbol As String, ByVal last As String, ByVal prev As String, ByVal chg As String, ByVal pchg As String, ByVal turnover As String) As String
         Return "LE," & String.Join(";", symbol, last, "1000", last, last, "", "16:31:05", "", prev, prev, chg, pchg, "", "", "", turnover,
@@ -63,9 +59,9 @@ Public Class WarrantTests
         ' 0.93456 × call 4.0905 = 3.8228, delta 0.93456 × 0.40488 = 0.3784, gearing 34.25 / 5.45 = 6.28.
         Assert.Equal({"PTT-W1", "15/03/24 16:30:00", "5.20", "5.45", "4.81", "34.25", "31/08/28", "1.0000", "32.00", "4.47",
                       "5.84", "2.50", "253", "22.34%", "3.8228", "9.34", "42.57", "6.28", "0.3784", "2.3780", "125,000",
-                      "2,000,000,000", "(P) 3.20", "58.72", "7.03"}, Column(grid, 2))
+                      "2,000,000,000", "(P) 3.20", "58.72", "7.03"}, Column(grid, 2, 1, 25))
         ' The put CPALL-P1: discount (7.05 + 60 - 55.75) × 1 = 11.30, in the money (60 - 55.75) / 60 = 7.08%.
-        Assert.Equal({"CPALL-P1", "90", "(D) 11.30", "160.28", "7.08"}, Column(grid, 4).Where(Function(t, i) {0, 12, 22, 23, 24}.Contains(i)).ToArray())
+        Assert.Equal({"CPALL-P1", "90", "(D) 11.30", "160.28", "7.08"}, Column(grid, 4, 1, 25).Where(Function(t, i) {0, 12, 22, 23, 24}.Contains(i)).ToArray())
         ' SET50-C1 follows the SET50 index level.
         Assert.Equal({"SET50-C1", "882.11"}, {grid.TextMatrix(1, 5), grid.TextMatrix(6, 5)})
         Assert.Equal("KBANK-C1", grid.TextMatrix(1, 3))
@@ -87,7 +83,7 @@ Public Class WarrantTests
         ' ADVANC-W1 expired on 08/03/2024: no period and no value, so premium, gearing and delta are 0.
         Assert.Equal({"ADVANC-W1", "15/03/24 16:30:00", "31.50", "32.00", "1.59", "212.00", "08/03/24", "1.0000", "180.00", "0.00",
                       "3.63", "2.50", "253", "19.40%", "0.0000", "0.00", "0.00", "0.00", "0.0000", "0.0000", "",
-                      "100,000,000", "(P) 0.00", "0.00", "17.78"}, Column(grid, 3))
+                      "100,000,000", "(P) 0.00", "0.00", "17.78"}, Column(grid, 3, 1, 25))
         Assert.Equal("PTT-W1;ADVANC-W1;CPALL-P1;SET50-C1", prjMainApp.My.MySettings.Default.WarrantSymbols)
         Assert.Equal("253;253;90;253", prjMainApp.My.MySettings.Default.WarrantTradings)
 
@@ -139,7 +135,7 @@ Public Class WarrantTests
 
         Me.Click(widget, 1, 2)
         Enter(widget.Combobox, "")
-        Assert.Equal({"Enter"}.Concat(Enumerable.Repeat("", 24)).ToArray(), Column(grid, 2))
+        Assert.Equal({"Enter"}.Concat(Enumerable.Repeat("", 24)).ToArray(), Column(grid, 2, 1, 25))
         Assert.Equal(";KBANK-C1;CPALL-P1;SET50-C1", prjMainApp.My.MySettings.Default.WarrantSymbols)
 
         ' A warrant the list does not hold is not asked for.
@@ -153,7 +149,7 @@ Public Class WarrantTests
         Me.Click(widget, 1, 2)
         Enter(widget.Combobox, "zzz-w1")
         Assert.True(TestMarket.Pump(Function() Logged(main, "WebService_ReturnValueCompleted") AndAlso widget.FlagGetWs))
-        Assert.Equal(Enumerable.Repeat("", 24).ToArray(), Column(grid, 2).Skip(1).ToArray())
+        Assert.Equal(Enumerable.Repeat("", 24).ToArray(), Column(grid, 2, 1, 25).Skip(1).ToArray())
     End Sub
 
     <Fact>
