@@ -10,9 +10,10 @@ Public Class WarrantTests
 
     ''' <summary>
     ''' The warrant page of a new main app, its saved page (the settings' defaults) loaded as of the market's day,
-    ''' 2024-03-15. Its pages are shown in a window of their own, so the main app's Load does not add every other page.
+    ''' 2024-03-15. Its pages are shown in a window of their own, so the main app's Load does not add every other page;
+    ''' behind another page when hidden.
     ''' </summary>
-    Private Function LoadPage(ByRef main As frmMain) As prjWarrantMultiPage.wcWarrant
+    Private Function LoadPage(ByRef main As frmMain, Optional ByVal hidden As Boolean = False) As prjWarrantMultiPage.wcWarrant
         With prjMainApp.My.MySettings.Default
             .WarrantSymbols = "PTT-W1;KBANK-C1;CPALL-P1;SET50-C1"
             .WarrantTradings = "253;253;90;253"
@@ -22,6 +23,7 @@ Public Class WarrantTests
         main = TestMarket.NewMain()
         Dim widget As prjWarrantMultiPage.wcWarrant = main.AddWarrantPage()
         widget.DateNow = "2024-03-15"
+        If hidden Then main.tcWidgets.TabPages.Insert(0, "Other")
         Me.window.Controls.Add(main.tcWidgets)
         Me.window.Show()
         Assert.True(Me.Loaded(widget, 5), String.Join(" / ", main.lstLog.Items.Cast(Of String)()))
@@ -201,6 +203,27 @@ Public Class WarrantTests
         widget.DataIn("IS,A;95;900.00;19.86;2.26;1000;2000;3000;1;1;1;1;1;1;16:31:05;;;")
         Assert.Equal("900.00", grid.TextMatrix(6, 5))
         Assert.True(TestMarket.Pump(Function() grid.BackColorMatrix(6, 2) = widget.BgColor AndAlso grid.BackColorMatrix(6, 5) = widget.BgColor, 3000))
+        Assert.Empty(main.lstLog.Items.Cast(Of String)())
+    End Sub
+
+    <Fact>
+    Public Sub PageShownAfterFeedLinesArriveRedraws()
+        Dim main As frmMain = Nothing
+        Dim widget As prjWarrantMultiPage.wcWarrant = Me.LoadPage(main, True)
+        Dim grid As StockGridList = widget.gridlist
+        Dim paints As Integer = 0
+        AddHandler widget.PictureBox.Paint, Sub() paints += 1
+
+        ' The price flashes and its colour comes back while the page has never been shown.
+        Assert.False(widget.IsHandleCreated)
+        widget.DataIn(LeLine("PTT-W1", "5.60", "5.20", "0.40", "7.69", "1300"))
+        Assert.True(TestMarket.Pump(Function() grid.BackColorMatrix(4, 2) = widget.BgColor, 3000))
+
+        main.tcWidgets.SelectedIndex = 1
+        Assert.True(TestMarket.Pump(Function() paints > 0, 3000))
+        paints = 0
+        widget.DataIn(LeLine("PTT-W1", "5.65", "5.20", "0.45", "8.65", "1400"))
+        Assert.True(TestMarket.Pump(Function() paints > 0, 3000))
         Assert.Empty(main.lstLog.Items.Cast(Of String)())
     End Sub
 

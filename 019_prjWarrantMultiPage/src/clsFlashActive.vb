@@ -15,15 +15,16 @@ Public Class clsFlashActive
     End Sub
 
     ''' <summary>
-    ''' Elapsed handler of the one-shot timer, on a pool thread: stops the timer and restores the cell on the UI thread.
+    ''' Elapsed handler of the one-shot timer, on a pool thread: stops the timer and restores the cell on the UI thread
+    ''' once the widget has a window; before that only the colour is restored, as Timer1 would never tick if started here.
     ''' </summary>
     Public Sub FlashActive(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs)
         Try
             CType(sender, System.Timers.Timer).Dispose()
-            If _wcWar.InvokeRequired Then
+            If _wcWar.IsHandleCreated Then
                 _wcWar.BeginInvoke(New MethodInvoker(AddressOf RestoreBgColor))
             Else
-                RestoreBgColor()
+                _wcWar.gridlist.BackColorMatrix(_Row, _Col) = _wcWar.BgColor
             End If
         Catch ex As Exception
             DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodInfo.GetCurrentMethod.ToString, ex)
