@@ -67,6 +67,17 @@ Public Class FundamentalTests
     End Sub
 
     <Fact>
+    Public Sub DoubleClickOnTheGaugeRaisesOpenFreeFloat()
+        Dim main As frmMain = Nothing
+        Dim widget As prjFundamental.wcFundamental = Me.LoadPtt(main)
+
+        ' The left half of the gauge drawn below the grid.
+        Dim e As New MouseEventArgs(MouseButtons.Left, 2, CInt(Part(Of Single)(widget, "x")) + 5, CInt(Part(Of Single)(widget, "y")) + 5, 0)
+        Raise(widget.PictureBox, "OnMouseDoubleClick", e)
+        Assert.True(Logged(main, "Fundamental OpenFreeFloat: PTT"))
+    End Sub
+
+    <Fact>
     Public Sub LiveLinesRecomputeRatiosWithAFlashAndReplaceTheHeadline()
         Dim main As frmMain = Nothing
         Dim widget As prjFundamental.wcFundamental = Me.LoadPtt(main)
@@ -99,17 +110,32 @@ Public Class FundamentalTests
     End Sub
 
     <Fact>
-    Public Sub DashAsLastUpdateKeepsThePreviousOne()
+    Public Sub LiveLineOfASymbolWithoutDividendShowsADash()
+        Dim main As frmMain = Nothing
+        Dim widget As prjFundamental.wcFundamental = Me.LoadPtt(main)
+        Dim grid As clsGridList.clsGridList = Part(Of clsGridList.clsGridList)(widget, "oGridlist")
+
+        ' SCB has no reported quarter, so its dividend and yield are "-".
+        Enter(widget.ComboBox, "scb")
+        Assert.True(TestMarket.Pump(Function() grid.TextMatrix(3, 2) = "-" AndAlso widget.ComboBox.Enabled))
+        widget.DataIn("LE,SCB;109.50;500;111.50;106.50;1500;15:49:28;1896;109.5;108.50;1.00;0.922;.031;1802;25.11;109576;0;7849.2;S;13126;13889;908;953;;100;S;141.00;76.00;")
+        Assert.Equal("-", grid.TextMatrix(7, 2))
+        Assert.Empty(main.lstLog.Items.Cast(Of String)())
+    End Sub
+
+    <Fact>
+    Public Sub DashAsLastUpdateClearsThePreviousOneAndTheHeadline()
         Dim main As frmMain = Nothing
         Dim widget As prjFundamental.wcFundamental = Me.LoadPtt(main)
         Dim grid As clsGridList.clsGridList = Part(Of clsGridList.clsGridList)(widget, "oGridlist")
         Dim grid2 As clsGridList.clsGridList = Part(Of clsGridList.clsGridList)(widget, "oGridlist2")
 
-        ' TRUE has no reported quarter and no recommendations: figures show "-", counts are blank.
+        ' TRUE has no reported quarter, recommendations, update date or news: figures show "-", the rest is blank.
         Enter(widget.ComboBox, "true")
         Assert.True(TestMarket.Pump(Function() grid.TextMatrix(3, 2) = "-" AndAlso widget.ComboBox.Enabled))
         Assert.Equal("", grid2.TextMatrix(1, 3))
-        Assert.Equal("11/03/24 00:00:00", grid2.TextMatrix(2, 2))
+        Assert.Equal("", grid2.TextMatrix(2, 2))
+        Assert.Equal("", grid.TextMatrix(1, 1))
         Assert.Empty(main.lstLog.Items.Cast(Of String)())
     End Sub
 

@@ -1056,14 +1056,12 @@ Public Class wcFundamental
     Private Sub PictureBox1_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseDoubleClick
 
         Try
+            ' Only the left half of the gauge (x to x + RectangleW) opens the free-float view.
+            If e.X >= x AndAlso e.X <= x + RectangleW AndAlso e.Y >= y AndAlso e.Y <= y + RectangleH Then
+
+                RaiseEvent OpenFreeFloat()
+            End If
             If oGridlist.OnMouseDown(e.X, e.Y) = True Then
-                ' Only the left half of the gauge (x to x + RectangleW) opens the free-float view,
-                ' and only when the grid accepts the mouse-down.
-                If e.X >= x AndAlso e.X <= x + RectangleW AndAlso e.Y >= y AndAlso e.Y <= y + RectangleH Then
-
-                    RaiseEvent OpenFreeFloat()
-                End If
-
                 Row = oGridlist.RowSel
                 ' Row 1 holds the news headline. A double-click there passes the story key only
                 ' when a headline is shown.
@@ -1292,8 +1290,8 @@ Public Class wcFundamental
             End Try
 
             ' obj is one shared instance kept across replies and news messages. Any member not
-            ' assigned in this pass keeps its earlier value, for example LastUpdate when field 20
-            ' is "-", or TimeNews when field 30 is empty.
+            ' assigned in this pass keeps its earlier value, for example TimeNews when field 30 is
+            ' empty.
             With obj
                 .Id246 = strTemp(17)
                 .No_RecBuy = strTemp(18)
@@ -1301,6 +1299,8 @@ Public Class wcFundamental
                 strTemp(20) = Trim(strTemp(20))
                 If strTemp(20) <> "" AndAlso strTemp(20) <> "-" Then
                     .LastUpdate = CDate(strTemp(20)).ToString("dd/MM/yy HH:mm:ss")
+                Else
+                    .LastUpdate = ""
                 End If
 
                 'Update 09-03-2017
@@ -1419,12 +1419,13 @@ Public Class wcFundamental
                 oGridlist.TextMatrix(7, 2) = strDy
                 oGridlist.TextMatrix(7, 3) = strDyYTD
                 oGridlist.TextMatrix(7, 4) = strDyBackY
-                ' The headline row changes only when the reply has a news time. Otherwise row 1
-                ' keeps the previous headline.
+                ' The headline row is blank when the reply has no news time.
                 If strTemp(30) <> "" Then
                     .Title = ("News[" & dtTimeNews & "]" & " ") + oEncryptDecrypt.Decode(strTemp(26))
-                    oGridlist.TextMatrix(1, 1) = .Title
+                Else
+                    .Title = ""
                 End If
+                oGridlist.TextMatrix(1, 1) = .Title
 
                 ' A zero recommendation count shows as an empty cell, not as 0.
                 If CDbl(.No_RecBuy) = 0 Then
@@ -1768,10 +1769,10 @@ Public Class wcFundamental
                             End If
                             oGridlist.TextMatrix(7, 2) = strData.ToString
                         End If
-                        ' strTextDy and strData are both 3-decimal percentage text here, so a
-                        ' plain string comparison detects the change.
+                        ' strTextDy and strData are both 3-decimal percentage text here (strData
+                        ' "-" for a zero yield), so a plain string comparison detects the change.
                         If Not strTextDy = strData Then
-                            If CDbl(strData) <> 0 Then
+                            If Val(strData) <> 0 Then
                                 Timer2.Start()
                             End If
 
