@@ -66,10 +66,12 @@ Public Class SectoralIndicesTests
             Dim main As frmMain = Nothing
             Dim widget As wcSectoralIndices = Me.LoadPage(main, server)
             server.Market.FindStock("KBANK").Last = 126
+            ' PROP and ENERG back at their previous close leave three gainers where there were four.
+            server.Market.Stocks.Where(Function(s) s.Sector = "PROP" OrElse s.Sector = "ENERG").ToList().ForEach(Sub(s) s.Last = s.Prev)
             Me.Click(widget, "btnRefresh")
             Assert.True(TestMarket.Pump(Function() Me.Grid(widget, "Sector").TextMatrix(5, 3) <> "369.78" AndAlso Part(Of Button)(widget, "btnRefresh").Enabled))
             Assert.Equal({"BANK", "371.09", "375.46", "4.37", "1.18"}, Row(Me.Grid(widget, "Sector"), 5).Take(5).ToArray())
-            Assert.Equal({"CONMAT", "ICT", "PROP", "BANK", "ENERG"}, Column(Me.Grid(widget, "Gainer"), 1))
+            Assert.Equal({"CONMAT", "ICT", "BANK", "", ""}, Column(Me.Grid(widget, "Gainer"), 1))
         Finally
             server.Stop()
         End Try

@@ -1831,8 +1831,7 @@ Public Class wcSectoralIndices
         End Try
     End Sub
     ''' <summary>
-    ''' Each list fills its grid from row 3, in list order. Rows past the end of the most-value and
-    ''' gainer lists keep their old text. The loser grid is blanked only when its list is empty.
+    ''' Each grid's rows are blanked, then its list fills it from row 3, in list order.
     ''' </summary>
     Private Sub AddRankingValue()
         Try
@@ -1840,6 +1839,14 @@ Public Class wcSectoralIndices
             Dim i As Integer
 
             Dim oSector As clsSector
+            For Each oGrid As clsGridList.clsGridList In {oGridlistMostValue, oGridlistGainer, oGridlistLoser}
+                For i = 3 To oGrid.Rows
+                    oGrid.TextMatrix(i, 1) = ""
+                    oGrid.TextMatrix(i, 2) = ""
+                    oGrid.TextMatrix(i, 3) = ""
+                    oGrid.TextMatrix(i, 4) = ""
+                Next
+            Next
             If oMostValList IsNot Nothing Then
                 For i = 2 To oMostValList.Sectors.Count + 1
                     oSector = oMostValList.Sectors(i - 2)
@@ -1869,28 +1876,17 @@ Public Class wcSectoralIndices
                 Next
             End If
             If oLoserList IsNot Nothing Then
-                If oLoserList.Sectors.Count = 0 Then
-                    For i = 3 To oGridlistLoser.Rows
-                        If oGridlistLoser.TextMatrix(i, 1) <> "" Then
-                            oGridlistLoser.TextMatrix(i, 1) = ""
-                            oGridlistLoser.TextMatrix(i, 2) = ""
-                            oGridlistLoser.TextMatrix(i, 3) = ""
-                            oGridlistLoser.TextMatrix(i, 4) = ""
-                        End If
-                    Next
-                Else
-                    For i = 2 To oLoserList.Sectors.Count + 1
-                        oSector = oLoserList.Sectors(i - 2)
-                        oGridlistLoser.TextMatrix(i + 1, 1) = oSector.Sector
-                        oGridlistLoser.TextMatrix(i + 1, 2) = oSector.Last
-                        oGridlistLoser.TextMatrix(i + 1, 3) = oSector.Chg
-                        oGridlistLoser.TextMatrix(i + 1, 4) = oSector.PChg
-                        oGridlistLoser.ForeColorMatrix(i + 1, 1) = GetCompareColor(0, CDbl(oSector.Chg))
-                        oGridlistLoser.ForeColorMatrix(i + 1, 2) = GetCompareColor(0, CDbl(oSector.Chg))
-                        oGridlistLoser.ForeColorMatrix(i + 1, 3) = GetCompareColor(0, CDbl(oSector.Chg))
-                        oGridlistLoser.ForeColorMatrix(i + 1, 4) = GetCompareColor(0, CDbl(oSector.PChg))
-                    Next
-                End If
+                For i = 2 To oLoserList.Sectors.Count + 1
+                    oSector = oLoserList.Sectors(i - 2)
+                    oGridlistLoser.TextMatrix(i + 1, 1) = oSector.Sector
+                    oGridlistLoser.TextMatrix(i + 1, 2) = oSector.Last
+                    oGridlistLoser.TextMatrix(i + 1, 3) = oSector.Chg
+                    oGridlistLoser.TextMatrix(i + 1, 4) = oSector.PChg
+                    oGridlistLoser.ForeColorMatrix(i + 1, 1) = GetCompareColor(0, CDbl(oSector.Chg))
+                    oGridlistLoser.ForeColorMatrix(i + 1, 2) = GetCompareColor(0, CDbl(oSector.Chg))
+                    oGridlistLoser.ForeColorMatrix(i + 1, 3) = GetCompareColor(0, CDbl(oSector.Chg))
+                    oGridlistLoser.ForeColorMatrix(i + 1, 4) = GetCompareColor(0, CDbl(oSector.PChg))
+                Next
             End If
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub AddMostValue ", ex.Message)
