@@ -69,7 +69,8 @@ Partial Public Class wcMarketInfo
         Try
             oGridlist.StartRow = Array.IndexOf(arrTabPages, tcMarketInfo.TabPages(Index)) * 13
             If oGridlist.VScorllBar.Visible Then
-                oGridlist.VScorllBar.Value = Math.Min(oGridlist.StartRow, oGridlist.VScorllBar.Maximum)
+                oGridlist.StartRow = Math.Min(oGridlist.StartRow, oGridlist.VScorllBar.Maximum)
+                oGridlist.VScorllBar.Value = oGridlist.StartRow
             End If
             PictureBox1.Refresh()
         Catch ex As Exception
@@ -82,6 +83,18 @@ Partial Public Class wcMarketInfo
         If bLoaded Then
             Me.CurTabIndex = tcMarketInfo.SelectedIndex
             SetDisplayTabIndex(intCurTabIndex)
+        End If
+    End Sub
+
+    Private Sub wcMarketInfo_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseWheel
+        oGridlist.OnMouseWheel(sender, e)
+    End Sub
+
+    Private Sub PictureBox1_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.Resize
+        ' Before LoadControl, the grid has no columns to resize.
+        If bLoaded Then
+            ReSizePictureBox()
+            PictureBox1.Refresh()
         End If
     End Sub
 
