@@ -39,12 +39,13 @@ Public Class ImpactBySectorTests
         Dim grid As StockGridList = widget.oGridlist
         Assert.True(TestMarket.Pump(Function() Me.Loaded(widget)))
 
-        Assert.Equal({"AGRI", "FOOD", "BANK", "FIN", "PROP", "CONMAT", "ENERG", "COMM", "TRANS", "ICT"},
+        Assert.Equal({"AGRI", "FOOD", "BANK", "FIN", "PROP", "CONMAT", "ENERG", "COMM", "TRANS", "ICT", "FASHION", "HOME", "PERSON", "INSUR",
+                      "AUTO", "IMM", "PAPER", "PETRO", "PKG", "STEEL", "CONS", "PF&REIT", "MINE", "HELTH", "MEDIA", "PROF", "TOURISM", "ETRON"},
                      Enumerable.Range(2, grid.Rows - 1).Select(Function(r) grid.TextMatrix(r, 1)).ToArray())
         ' ENERG: 1390.52 × (PTT +1.00 × 28,563M, PTTEP -1.50 × 3,970M, GULF -0.25 × 11,733M, BANPU +0.05 × 8,452M)
         ' ÷ the SET's previous market value.
-        Assert.Equal("4.0250", grid.TextMatrix(8, 2))
-        Assert.Equal("-2.6051", grid.TextMatrix(10, 2))
+        Assert.Equal("3.0825", grid.TextMatrix(8, 2))
+        Assert.Equal("-1.9950", grid.TextMatrix(10, 2))
         Assert.Equal(Color.Lime, grid.ForeColorMatrix(8, 1))
         Assert.Equal(Color.Red, grid.ForeColorMatrix(10, 2))
         Assert.Empty(main.lstLog.Items.Cast(Of String)())
@@ -59,14 +60,14 @@ Public Class ImpactBySectorTests
             Dim widget As wcImpactBySector = main.AddImpactBySectorPage()
             Dim grid As StockGridList = widget.oGridlist
             Assert.True(TestMarket.Pump(Function() Me.Loaded(widget)))
-            Assert.Equal("1.8630", grid.TextMatrix(7, 2))
+            Assert.Equal("1.4267", grid.TextMatrix(7, 2))
 
             ' SCCC moves from 135.50 down to 131.00, as the feed moves prices.
             server.Market.FindStock("SCCC").Last -= 4.5
             Raise(Part(Of Button)(widget, "btnRefresh"), "OnClick", EventArgs.Empty)
-            Assert.True(TestMarket.Pump(Function() grid.TextMatrix(7, 2) <> "1.8630" AndAlso Part(Of Boolean)(widget, "FlagGetWS")))
-            Assert.Equal("1.5944", grid.TextMatrix(7, 2))
-            Assert.Equal(10, grid.Rows - 1)
+            Assert.True(TestMarket.Pump(Function() grid.TextMatrix(7, 2) <> "1.4267" AndAlso Part(Of Boolean)(widget, "FlagGetWS")))
+            Assert.Equal("1.2211", grid.TextMatrix(7, 2))
+            Assert.Equal(28, grid.Rows - 1)
         Finally
             server.Stop()
         End Try

@@ -34,7 +34,7 @@ Public Class IndustryIndexTests
         Dim setGrid As StockGridList = Part(Of StockGridList)(widget, "oGridlistSET")
         Dim mai As StockGridList = Part(Of StockGridList)(widget, "oGridlistMAI")
 
-        Assert.Equal({"AGRO", "FINCIAL", "PROPCON", "RESOURC", "SERVICE", "TECH", ""}, Enumerable.Range(2, 7).Select(Function(r) setGrid.TextMatrix(r, 1).Trim()).ToArray())
+        Assert.Equal({"AGRO", "FINCIAL", "PROPCON", "RESOURC", "SERVICE", "TECH", "CONSUMP", "INDUS", ""}, Enumerable.Range(2, 9).Select(Function(r) setGrid.TextMatrix(r, 1).Trim()).ToArray())
         Assert.Equal({" AGRO", "442.49"}, Row(setGrid, 2).Take(2).ToArray())
         Assert.Equal(-9.87, CDbl(setGrid.TextMatrix(2, 3)), 2)
         Assert.Equal(-2.18, CDbl(setGrid.TextMatrix(2, 4)), 2)
@@ -81,7 +81,7 @@ Public Class IndustryIndexTests
         Assert.Equal("450", setGrid.TextMatrix(2, 2))
         Assert.Equal(-2.36, CDbl(setGrid.TextMatrix(2, 3)), 2)
         Assert.Equal(-0.52, CDbl(setGrid.TextMatrix(2, 4)), 2)
-        Assert.Equal("157.61", setGrid.TextMatrix(3, 2))
+        Assert.Equal("157.69", setGrid.TextMatrix(3, 2))
         Assert.Equal(0.82, CDbl(setGrid.TextMatrix(4, 4)), 2)
         Assert.Equal(Color.Lime, setGrid.ForeColorMatrix(4, 2))
         Assert.Equal("2024-03-15", setGrid.TextMatrix(2, 7))

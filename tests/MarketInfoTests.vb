@@ -41,10 +41,10 @@ Public Class MarketInfoTests
 
         Assert.Equal({"SET", "SET50", "SET100", "MAI", "SETHD", "SSET", "SETCLMV", "SETTHSI", "SETWB", "SET50FF", "SET100FF"}, TabTexts(widget))
         Assert.Equal(143, widget.oGridlist.Rows)
-        Assert.Equal({"1,392.95", "2.43", "0.17"}, Row(widget, 3))
-        Assert.Equal({"1,390.52", "1,391.14", "1,422.56"}, Row(widget, 5))
-        Assert.Equal({"254,723", "32,041.12", "458,500"}, Row(widget, 9))
-        Assert.Equal({"9", "", "129,600"}, Row(widget, 11))
+        Assert.Equal({"1,391.20", "0.68", "0.05"}, Row(widget, 3))
+        Assert.Equal({"1,390.52", "1,390.66", "1,420.65"}, Row(widget, 5))
+        Assert.Equal({"342,843", "37,751.37", "617,120"}, Row(widget, 9))
+        Assert.Equal({"18", "", "200,260"}, Row(widget, 11))
         Assert.Equal({"N/A", "", "N/A"}, Row(widget, 12))
         Assert.Equal(Color.Lime, widget.oGridlist.ForeColorMatrix(3, 1))
         ' SET50 and SET100 change from their previous close; mai, SETHD, sSET, SETCLMV, SETTHSI and the optional blocks.

@@ -25,15 +25,6 @@ Public Class SectoralIndicesTests
         Return Enumerable.Range(3, grid.Rows - 2).Select(Function(r) grid.TextMatrix(r, c)).ToArray()
     End Function
 
-    ''' <summary>A market service of its own with sectors S11 to S25 added after the ten of market.xml.</summary>
-    Private Function ServerWith25Sectors() As MarketServer
-        Dim server As MarketServer = TestMarket.StartServer()
-        For i As Integer = 11 To 25
-            server.Market.Sectors.Add(New Group With {.Symbol = "S" & i, .Prev = 100 + i})
-        Next
-        Return server
-    End Function
-
     Private Sub Click(ByVal widget As wcSectoralIndices, ByVal name As String)
         Raise(Part(Of Button)(widget, name), "OnClick", EventArgs.Empty)
     End Sub
@@ -45,17 +36,16 @@ Public Class SectoralIndicesTests
         Dim top As clsGridList.clsGridList = Me.Grid(widget, "SetIndex")
 
         Assert.Equal("Set Index     Date Time # 15/03/2024 16:30", top.TextMatrix(1, 1))
-        Assert.Equal({"1392.95", "2.43", "0.17", "254723", "32041.12", "458500", "882.11", "1.97", "0.22", "880.14", "900.52", "859.16"}, Row(top, 3))
+        Assert.Equal({"1391.20", "0.68", "0.05", "342843", "37751.37", "617120", "882.11", "1.97", "0.22", "880.14", "900.52", "859.16"}, Row(top, 3))
         Assert.Equal(Color.Lime, top.ForeColorMatrix(3, 1))
-        ' All ten sectors of the market, the last one too, on page 1.
+        ' The sectors in market.xml's order on page 1.
         Assert.Equal({"AGRI", "FOOD", "BANK", "FIN", "PROP", "CONMAT", "ENERG", "COMM", "TRANS", "ICT"},
                      Column(Me.Grid(widget, "Sector"), 1).Take(10).ToArray())
         Assert.Equal({"BANK", "371.09", "369.78", "-1.31", "-0.35", "378.27", "363.74", "90700000", "11242025"}, Row(Me.Grid(widget, "Sector"), 5))
         Assert.Equal({"BANK", "CONMAT", "ENERG", "ICT", "FOOD"}, Column(Me.Grid(widget, "MostValue"), 1))
         Assert.Equal(Color.Red, Me.Grid(widget, "MostValue").ForeColorMatrix(3, 1))
-        Assert.Equal({"CONMAT", "ICT", "PROP", "ENERG", ""}, Column(Me.Grid(widget, "Gainer"), 1))
+        Assert.Equal({"CONMAT", "ICT", "CONS", "MEDIA", "IMM"}, Column(Me.Grid(widget, "Gainer"), 1))
         Assert.Equal({"FOOD", "9873.28", "-239.49", "-2.37"}, Row(Me.Grid(widget, "Loser"), 3))
-        Assert.False(Part(Of Button)(widget, "btnAfter").Enabled)
         Assert.Empty(main.lstLog.Items.Cast(Of String)())
     End Sub
 
@@ -65,11 +55,11 @@ Public Class SectoralIndicesTests
         Try
             Dim main As frmMain = Nothing
             Dim widget As wcSectoralIndices = Me.LoadPage(main, server)
-            server.Market.FindStock("KBANK").Last = 126
+            server.Market.FindStock("KBANK").Last = 128
             Me.Click(widget, "btnRefresh")
             Assert.True(TestMarket.Pump(Function() Me.Grid(widget, "Sector").TextMatrix(5, 3) <> "369.78" AndAlso Part(Of Button)(widget, "btnRefresh").Enabled))
-            Assert.Equal({"BANK", "371.09", "375.46", "4.37", "1.18"}, Row(Me.Grid(widget, "Sector"), 5).Take(5).ToArray())
-            Assert.Equal({"CONMAT", "ICT", "PROP", "BANK", "ENERG"}, Column(Me.Grid(widget, "Gainer"), 1))
+            Assert.Equal({"BANK", "371.09", "377.35", "6.26", "1.69"}, Row(Me.Grid(widget, "Sector"), 5).Take(5).ToArray())
+            Assert.Equal({"CONMAT", "BANK", "ICT", "CONS", "MEDIA"}, Column(Me.Grid(widget, "Gainer"), 1))
         Finally
             server.Stop()
         End Try
@@ -77,28 +67,23 @@ Public Class SectoralIndicesTests
 
     <Fact>
     Public Sub MoreThanTwentySectorsPageWithNextAndPrevious()
-        Dim server As MarketServer = Me.ServerWith25Sectors()
-        Try
-            Dim main As frmMain = Nothing
-            Dim widget As wcSectoralIndices = Me.LoadPage(main, server)
-            Dim sectors As clsGridList.clsGridList = Me.Grid(widget, "Sector")
-            Assert.Equal(20, Column(sectors, 1).Length)
-            Assert.Equal({"AGRI", "S20"}, {sectors.TextMatrix(3, 1), sectors.TextMatrix(22, 1)})
-            Assert.True(Part(Of Button)(widget, "btnAfter").Enabled)
+        Dim main As frmMain = Nothing
+        Dim widget As wcSectoralIndices = Me.LoadPage(main)
+        Dim sectors As clsGridList.clsGridList = Me.Grid(widget, "Sector")
+        Assert.Equal(20, Column(sectors, 1).Length)
+        Assert.Equal({"AGRI", "STEEL"}, {sectors.TextMatrix(3, 1), sectors.TextMatrix(22, 1)})
+        Assert.True(Part(Of Button)(widget, "btnAfter").Enabled)
 
-            Me.Click(widget, "btnAfter")
-            Assert.Equal({"S21", "S22", "S23", "S24", "S25", "", ""}, Column(sectors, 1).Take(7).ToArray())
-            Assert.Equal({"S21", "121", "121", "0", "0"}, Row(sectors, 3).Take(5).ToArray())
-            Assert.True(Part(Of Button)(widget, "btnPrev").Enabled)
-            Assert.False(Part(Of Button)(widget, "btnAfter").Enabled)
+        Me.Click(widget, "btnAfter")
+        Assert.Equal({"CONS", "PF&REIT", "MINE", "HELTH", "MEDIA", "PROF", "TOURISM", "ETRON", ""}, Column(sectors, 1).Take(9).ToArray())
+        Assert.Equal({"CONS", "187.44", "190.12", "2.68", "1.43"}, Row(sectors, 3).Take(5).ToArray())
+        Assert.True(Part(Of Button)(widget, "btnPrev").Enabled)
+        Assert.False(Part(Of Button)(widget, "btnAfter").Enabled)
 
-            Me.Click(widget, "btnPrev")
-            Assert.Equal({"AGRI", "S20"}, {sectors.TextMatrix(3, 1), sectors.TextMatrix(22, 1)})
-            Assert.True(Part(Of Button)(widget, "btnAfter").Enabled)
-            Assert.Empty(main.lstLog.Items.Cast(Of String)())
-        Finally
-            server.Stop()
-        End Try
+        Me.Click(widget, "btnPrev")
+        Assert.Equal({"AGRI", "STEEL"}, {sectors.TextMatrix(3, 1), sectors.TextMatrix(22, 1)})
+        Assert.True(Part(Of Button)(widget, "btnAfter").Enabled)
+        Assert.Empty(main.lstLog.Items.Cast(Of String)())
     End Sub
 
     <Fact>
