@@ -49,7 +49,7 @@ Public Class FundamentalStatusTests
         Assert.Equal(Color.Red, widget.lblLast.ForeColor)
         Assert.Equal("34.66", Me.Status(widget, "3").ControlsStatus.lblValue.Text)
         Assert.Equal("A+", Me.Status(widget, "3").ValueStatus.Grade)
-        Assert.Equal("Rank 2 of 25", Me.Status(widget, "3").ControlsStatus.lblLevel.Text)
+        Assert.Equal("2/25", Me.Status(widget, "3").ControlsStatus.lblLevel.Text)
         Assert.NotNull(Me.Status(widget, "3").ControlsStatus.GagueBar.BackgroundImage)
         Assert.Equal("D", Me.Status(widget, "5").ValueStatus.Grade)
         ' The profile's escaped ":" and "," come back through Decode.
@@ -63,7 +63,7 @@ Public Class FundamentalStatusTests
         Dim widget As ucFundamentalStatus = Me.NewPage(main)
         Me.LoadSymbol(main, widget, "KBANK")
         widget.ComboBoxMarketStatus.SelectedItem = "SET50"
-        Assert.True(TestMarket.Pump(Function() Me.Status(widget, "3").ControlsStatus.lblLevel.Text = "Rank 1 of 20" AndAlso widget.ComboBoxMarketStatus.Enabled))
+        Assert.True(TestMarket.Pump(Function() Me.Status(widget, "3").ControlsStatus.lblLevel.Text = "1/20" AndAlso widget.ComboBoxMarketStatus.Enabled))
         Assert.Equal("95", widget.MarketStatus)
         Assert.Equal("B+", Me.Status(widget, "6").ValueStatus.Grade)
     End Sub
@@ -78,7 +78,7 @@ Public Class FundamentalStatusTests
         Assert.DoesNotContain("MAI", markets)
 
         Me.LoadSymbol(main, widget, "AU")
-        Assert.True(TestMarket.Pump(Function() Me.Status(widget, "1").ControlsStatus.lblLevel.Text.EndsWith("of 7")))
+        Assert.True(TestMarket.Pump(Function() Me.Status(widget, "1").ControlsStatus.lblLevel.Text.EndsWith("/7")))
         Assert.Equal(New String() {"MAI"}, widget.ComboBoxMarketStatus.Items.Cast(Of String)().ToArray())
     End Sub
 

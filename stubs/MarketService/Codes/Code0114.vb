@@ -5,7 +5,7 @@ Partial Public Class Market
     ''' <summary>
     ''' Param "SYMBOL|marketId|packageType". Reply "last;PE;PBV;DPS;EPS;BVPS;prev;ceiling;floor#records#profile":
     ''' records "symbol;valueId;value;grade;level|…" for the values the symbol has; grade A+ A B+ B C+ C D+ D by its rank
-    ''' among the market's symbols (eight equal steps from the top), level "Rank r of n"; the profile escaped.
+    ''' among the market's symbols (eight equal steps from the top), level "r/n" (rank r of n); the profile escaped.
     ''' </summary>
     Private Function Code0114(ByVal Param As String) As String
         Dim parts() As String = Param.Split("|"c)
@@ -31,7 +31,7 @@ Partial Public Class Market
             Dim ranking As List(Of KeyValuePair(Of String, Double)) = Me.FundamentalRanking(stock, v, market)
             Dim rank As Integer = FundamentalRank(ranking, value, Attr(v, "better") = "low")
             Dim grade As String = grades(Math.Min(7, (rank - 1) * 8 \ ranking.Count))
-            records.Add(String.Join(";", stock.Symbol, Attr(v, "id"), Fmt(value), grade, "Rank " & rank & " of " & ranking.Count))
+            records.Add(String.Join(";", stock.Symbol, Attr(v, "id"), Fmt(value), grade, rank & "/" & ranking.Count))
         Next
         Return quote & "#" & String.Join("|", records) & "#" & Encode(Attr(f, "profile"))
     End Function
