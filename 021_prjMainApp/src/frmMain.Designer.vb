@@ -17,8 +17,10 @@ Partial Class frmMain
 
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
         Me.tcWidgets = New System.Windows.Forms.TabControl()
         Me.lstLog = New System.Windows.Forms.ListBox()
+        Me.ttColumn = New System.Windows.Forms.ToolTip(Me.components)
         Me.SuspendLayout()
         '
         'tcWidgets
@@ -54,5 +56,6 @@ Partial Class frmMain
     End Sub
     Friend WithEvents tcWidgets As System.Windows.Forms.TabControl
     Friend WithEvents lstLog As System.Windows.Forms.ListBox
+    Friend WithEvents ttColumn As System.Windows.Forms.ToolTip
 
 End Class

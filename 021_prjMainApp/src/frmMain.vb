@@ -59,6 +59,15 @@ Public Class frmMain
         Return page
     End Function
 
+    ''' <summary>
+    ''' Shows the text a widget raises with MouseOverColumn in the tooltip, near the mouse over that widget; its
+    ''' MouseLeaveColumn hides it. A widget shows the wait cursor while its request is out (StartGetWs or EnableLoading
+    ''' up to LoadComplete or Disableloading, raised also when the request failed).
+    ''' </summary>
+    Private Sub ShowTip(ByVal widget As Control, ByVal Text As String)
+        Me.ttColumn.Show(Text, widget, widget.PointToClient(Cursor.Position) + New Size(12, 16))
+    End Sub
+
     Public Function AddMostActiveByPeriodPage() As prjMostActiveByPeriod.wcMostActiveByPeriod
         Dim widget As New prjMostActiveByPeriod.wcMostActiveByPeriod()
         AddHandler widget.SendErrorMsg, AddressOf Me.AddLog
@@ -140,6 +149,10 @@ Public Class frmMain
         AddHandler widget.DoubleClickColumn, Sub(NewIDs) Me.AddLog("Forecast DoubleClickColumn", NewIDs)
         AddHandler widget.Drag, Sub(strSymbol, Color) Me.AddLog("Forecast Drag", strSymbol)
         AddHandler widget.OpenWith, Sub(Symbol) Me.AddLog("Forecast OpenWith", Symbol)
+        AddHandler widget.MouseOverColumn, Sub(Text) Me.ShowTip(widget, Text)
+        AddHandler widget.MouseLeaveColumn, Sub() Me.ttColumn.Hide(widget)
+        AddHandler widget.StartGetWs, Sub() widget.UseWaitCursor = True
+        AddHandler widget.LoadComplete, Sub() widget.UseWaitCursor = False
         Me.AddPage("Forecast", widget)
         widget.LoadControl()
         Me.FeedWidgets.Add(widget)
@@ -176,6 +189,10 @@ Public Class frmMain
         AddHandler widget.DoubleClickColumn, Sub(NewIDs) Me.AddLog("Fundamental DoubleClickColumn", NewIDs)
         AddHandler widget.Drag, Sub(strSymbol, Color) Me.AddLog("Fundamental Drag", strSymbol)
         AddHandler widget.OpenWith, Sub(Symbol) Me.AddLog("Fundamental OpenWith", Symbol)
+        AddHandler widget.MouseOverColumn, Sub(Text) Me.ShowTip(widget, Text)
+        AddHandler widget.MouseLeaveColumn, Sub() Me.ttColumn.Hide(widget)
+        AddHandler widget.StartGetWs, Sub() widget.UseWaitCursor = True
+        AddHandler widget.LoadComplete, Sub() widget.UseWaitCursor = False
         Me.AddPage("Fundamental", widget)
         widget.LoadControl()
         Me.FeedWidgets.Add(widget)
@@ -183,7 +200,8 @@ Public Class frmMain
     End Function
 
     ''' <summary>
-    ''' Each sector's impact on the SET index. Permission stays at the widget's default, so Auto Refresh stays hidden.
+    ''' Each sector's impact on the SET index. Permission stays at the widget's default, so Auto Refresh stays hidden;
+    ''' its refresh choices only pass through the settings ImpactAutoRefresh and ImpactRefreshTime.
     ''' </summary>
     Public Function AddImpactBySectorPage() As prjImpactBySector.wcImpactBySector
         Dim widget As New prjImpactBySector.wcImpactBySector()
@@ -197,11 +215,20 @@ Public Class frmMain
         widget.FontHeaderColor = Color.White
         widget.HeaderBgColor = Color.Navy
         widget.SortHeaderBgColor = Color.Navy
+        widget.AutoRefresh = My.Settings.ImpactAutoRefresh
+        widget.RefreshTime = My.Settings.ImpactRefreshTime
         AddHandler widget.SendErrorMsg, AddressOf Me.AddLog
         AddHandler widget.DoubleClickColumn, Sub(Symbol, Row, Col) Me.AddLog("Impact by Sector DoubleClickColumn", Symbol)
         AddHandler widget.Drag, Sub(strSymbol, oColor) Me.AddLog("Impact by Sector Drag", strSymbol)
         AddHandler widget.OpenWith, Sub(Symbol) Me.AddLog("Impact by Sector OpenWith", Symbol)
-        AddHandler widget.ItemChange, Sub(bRefresh, strRefreshTime) Me.AddLog("Impact by Sector ItemChange", bRefresh & " " & strRefreshTime)
+        AddHandler widget.ItemChange, Sub(bRefresh, strRefreshTime)
+                                          My.Settings.ImpactAutoRefresh = bRefresh
+                                          My.Settings.ImpactRefreshTime = strRefreshTime
+                                      End Sub
+        AddHandler widget.MouseOverColumn, Sub(Text) Me.ShowTip(widget, Text)
+        AddHandler widget.MouseLeaveColumn, Sub() Me.ttColumn.Hide(widget)
+        AddHandler widget.StartGetWs, Sub() widget.UseWaitCursor = True
+        AddHandler widget.LoadComplete, Sub() widget.UseWaitCursor = False
         Me.AddPage("Impact by Sector", widget)
         widget.LoadControl()
         Return widget
@@ -220,13 +247,18 @@ Public Class frmMain
         AddHandler widget.SendErrorMsg, AddressOf Me.AddLog
         AddHandler widget.Drag, Sub(strSymbol, Color) Me.AddLog("Form 246-2 Drag", strSymbol)
         AddHandler widget.OpenWith, Sub(Symbol) Me.AddLog("Form 246-2 OpenWith", Symbol)
+        AddHandler widget.MouseOverColumn, Sub(Text) Me.ShowTip(widget, Text)
+        AddHandler widget.MouseLeaveColumn, Sub() Me.ttColumn.Hide(widget)
+        AddHandler widget.StartGetWs, Sub() widget.UseWaitCursor = True
+        AddHandler widget.LoadComplete, Sub() widget.UseWaitCursor = False
         Me.AddPage("Form 246-2", widget)
         widget.LoadControl()
         Return widget
     End Function
 
     ''' <summary>
-    ''' The F-Score / G-Score checklist of a symbol, both score types enabled.
+    ''' The F-Score / G-Score checklist of a symbol, both score types enabled; the symbol and type shown last (settings
+    ''' FScoreSymbol, FScoreType) are loaded on start.
     ''' </summary>
     Public Function AddFScoreGScorePage() As F_Score_G_Score_Analysis.ucFScoreGScoreAnalysis
         Dim widget As New F_Score_G_Score_Analysis.ucFScoreGScoreAnalysis()
@@ -244,10 +276,19 @@ Public Class frmMain
         widget.HeaderBgColor = Color.Navy
         widget.SubHeaderBgColor = Color.FromArgb(32, 32, 32)
         widget.RemarkColor = Color.Silver
+        widget.SymbolList = My.Settings.FScoreSymbol
+        widget.TypeList = My.Settings.FScoreType
         AddHandler widget.SendErrorMsg, AddressOf Me.AddLog
         AddHandler widget.OpenWith, Sub(Symbol) Me.AddLog("F-Score / G-Score OpenWith", Symbol)
+        AddHandler widget.ItemChange, Sub(symbol, type)
+                                          My.Settings.FScoreSymbol = symbol
+                                          My.Settings.FScoreType = type
+                                      End Sub
+        AddHandler widget.StartGetWs, Sub() widget.UseWaitCursor = True
+        AddHandler widget.LoadComplete, Sub() widget.UseWaitCursor = False
         Me.AddPage("F-Score / G-Score", widget)
         widget.LoadControls()
+        widget.ResizePictureBox()
         Return widget
     End Function
 
@@ -295,6 +336,10 @@ Public Class frmMain
         AddHandler widget.DoubleClickColumn, Sub(Symbol, Row, Col) Me.AddLog("SectorIndex DoubleClickColumn", Symbol)
         AddHandler widget.Drag, Sub(Symbol, Color) Me.AddLog("SectorIndex Drag", Symbol)
         AddHandler widget.OpenWith, Sub(Symbol) Me.AddLog("SectorIndex OpenWith", Symbol)
+        AddHandler widget.MouseOverColumn, Sub(Text) Me.ShowTip(widget, Text)
+        AddHandler widget.MouseLeaveColumn, Sub() Me.ttColumn.Hide(widget)
+        AddHandler widget.StartGetWs, Sub() widget.UseWaitCursor = True
+        AddHandler widget.LoadComplete, Sub() widget.UseWaitCursor = False
         Me.AddPage("Sector Index", widget)
         Me.FeedWidgets.Add(widget)
         widget.LoadControl()
@@ -330,6 +375,10 @@ Public Class frmMain
         AddHandler widget.DoubleClickColumn, Sub(Symbol, Row, Col) Me.AddLog("IndustryIndex DoubleClickColumn", Symbol)
         AddHandler widget.Drag, Sub(Symbol, Color) Me.AddLog("IndustryIndex Drag", Symbol)
         AddHandler widget.OpenWith, Sub(Symbol) If Symbol <> "" Then Me.AddLog("IndustryIndex OpenWith", Symbol)
+        AddHandler widget.MouseOverColumn, Sub(Text) Me.ShowTip(widget, Text)
+        AddHandler widget.MouseLeaveColumn, Sub() Me.ttColumn.Hide(widget)
+        AddHandler widget.StartGetWs, Sub() widget.UseWaitCursor = True
+        AddHandler widget.LoadComplete, Sub() widget.UseWaitCursor = False
         Me.AddPage("Industry Index", widget)
         Me.FeedWidgets.Add(widget)
         widget.LoadControl()
@@ -363,6 +412,8 @@ Public Class frmMain
         AddHandler widget.SendErrorMsg, AddressOf Me.AddLog
         Dim page As TabPage = Me.AddPage("Market Info", widget)
         AddHandler widget.LoadComplete, Sub(Symbol, TypeSymbol) page.Text = "Market Info " & widget.EndOfDay
+        AddHandler widget.StartGetWs, Sub() widget.UseWaitCursor = True
+        AddHandler widget.LoadComplete, Sub() widget.UseWaitCursor = False
         Me.FeedWidgets.Add(widget)
         widget.LoadControl()
         Return widget
@@ -388,6 +439,10 @@ Public Class frmMain
         AddHandler widget.DoubleClickColumn, Sub(Symbol, Row, Col, Type) Me.AddLog("Sectoral Indices DoubleClickColumn", Symbol & " (" & Type & ")")
         AddHandler widget.Drag, Sub(Symbol, Color) Me.AddLog("Sectoral Indices Drag", Symbol)
         AddHandler widget.OpenWith, Sub(Symbol) If Symbol <> "" Then Me.AddLog("Sectoral Indices OpenWith", Symbol)
+        AddHandler widget.MouseOverColumn, Sub(Text) Me.ShowTip(widget, Text)
+        AddHandler widget.MouseLeaveColumn, Sub() Me.ttColumn.Hide(widget)
+        AddHandler widget.StartGetWs, Sub() widget.UseWaitCursor = True
+        AddHandler widget.LoadComplete, Sub() widget.UseWaitCursor = False
         Me.AddPage("Sectoral Indices", widget)
         Me.FeedWidgets.Add(widget)
         widget.LoadControl()
@@ -434,7 +489,9 @@ Public Class frmMain
 
     ''' <summary>
     ''' The fundamental status of a symbol: its values graded within a market ("Compare With": the SET markets for SET
-    ''' symbols, MAI for the others); a level opens the ranking window. PackageType stays at the widget's default.
+    ''' symbols, MAI for the others); a level opens the ranking window, the F-Score or G-Score value the F-Score / G-Score
+    ''' page. The symbol and market shown last (settings FundamentalStatusSymbol, FundamentalStatusMarket) are loaded on
+    ''' start. PackageType stays at the widget's default.
     ''' </summary>
     Public Function AddFundamentalStatusPage() As prjFundamentalStatus.ucFundamentalStatus
         Dim widget As New prjFundamentalStatus.ucFundamentalStatus()
@@ -443,6 +500,8 @@ Public Class frmMain
         widget.SymbolSetOnly = Me.SymbolsSET
         widget.ComboBoxAutoComplete.AutoCompleteCustomSource = Me.Symbols
         widget.AutoComplete = True
+        widget.MarketStatus = My.Settings.FundamentalStatusMarket
+        widget.SymbolList = My.Settings.FundamentalStatusSymbol
         widget.FontName = "Tahoma"
         widget.FontSize = 9
         widget.BgColor = Color.Black
@@ -460,7 +519,19 @@ Public Class frmMain
         widget.VolumeColor = Color.Cyan
         AddHandler widget.SendErrorMsg, AddressOf Me.AddLog
         AddHandler widget.GetTitleSymbol, Sub(Symbol, ShareType) If Me.SymbolNames.ContainsKey(Symbol) Then widget.SetTitleSymbol(Me.SymbolNames(Symbol))
-        AddHandler widget.DoubleClickCell, Sub(Symbol, Type) Me.AddLog("Fundamental Status DoubleClickCell", Symbol & " " & Type)
+        AddHandler widget.DoubleClickCell, Sub(Symbol, Type)
+                                               Dim score As F_Score_G_Score_Analysis.ucFScoreGScoreAnalysis = Me.ShowPage(Of F_Score_G_Score_Analysis.ucFScoreGScoreAnalysis)()
+                                               ' The symbol in its box first, so that a change of type asks for that symbol only once.
+                                               score.ComboBox.Text = Symbol
+                                               score.TypeList = If(widget.GetValueName(Type) = "G-Score", "13", "12")
+                                               score.SymbolList = Symbol
+                                           End Sub
+        AddHandler widget.ItemChange, Sub()
+                                          My.Settings.FundamentalStatusMarket = widget.MarketStatus
+                                          My.Settings.FundamentalStatusSymbol = widget.SymbolList
+                                      End Sub
+        AddHandler widget.EnableLoading, Sub() widget.UseWaitCursor = True
+        AddHandler widget.Disableloading, Sub() widget.UseWaitCursor = False
         AddHandler widget.Drag, Sub(Symbol, Color) Me.AddLog("Fundamental Status Drag", Symbol)
         AddHandler widget.OpenWith, Sub(Symbol) Me.AddLog("Fundamental Status OpenWith", Symbol)
         Me.AddPage("Fundamental Status", widget)
@@ -471,11 +542,12 @@ Public Class frmMain
 
     ''' <summary>
     ''' Symbols ranked by the NVDR share of their trade value, for a market of the setting Markets, on the latest or an
-    ''' earlier trading day.
+    ''' earlier trading day; the market chosen last (setting NvdrSymbolType) is shown on start.
     ''' </summary>
     Public Function AddPercentNvdrTradeValueRankingPage() As prjPercentNvdrTradeValueRanking.ucPercentNvdrTradeValueRanking
         Dim widget As New prjPercentNvdrTradeValueRanking.ucPercentNvdrTradeValueRanking()
         widget.SymbolType = My.Settings.Markets
+        widget.IndexSaveSymbolType = My.Settings.NvdrSymbolType
         widget.URL = Me.ServiceUrl
         widget.KeyAuth = Me.KeyAuth
         widget.FontName = "Tahoma"
@@ -498,6 +570,11 @@ Public Class frmMain
         AddHandler widget.DoubleClickColumn, Sub(Symbol, Row, Col, ColName) Me.AddLog("NVDR Ranking DoubleClickColumn", Symbol & " " & ColName)
         AddHandler widget.Drag, Sub(Symbol, Color) Me.AddLog("NVDR Ranking Drag", Symbol)
         AddHandler widget.OpenWith, Sub(Symbol) If Symbol <> "" Then Me.AddLog("NVDR Ranking OpenWith", Symbol)
+        AddHandler widget.ItemChange, Sub() My.Settings.NvdrSymbolType = widget.IndexSaveSymbolType
+        AddHandler widget.MouseOverColumn, Sub(Text) Me.ShowTip(widget, Text)
+        AddHandler widget.MouseLeaveColumn, Sub() Me.ttColumn.Hide(widget)
+        AddHandler widget.StartGetWs, Sub() widget.UseWaitCursor = True
+        AddHandler widget.LoadComplete, Sub() widget.UseWaitCursor = False
         Me.AddPage("%NVDR Trade Value", widget)
         Me.FeedWidgets.Add(widget)
         widget.LoadControl()
@@ -507,7 +584,7 @@ Public Class frmMain
     ''' <summary>
     ''' Symbols ranked by the growth of a reported figure: the ranking types and periods come from the setting
     ''' RankingPermission, the groups are the markets of the setting Markets and the sectors. Share hands a picture to the
-    ''' main app.
+    ''' main app. The choices of the last Go and the layout (settings Ranking…) are given back on start.
     ''' </summary>
     Public Function AddFundamentalRankingPage() As FundamantalRanking.ucFundamantalRanking
         Dim widget As New FundamantalRanking.ucFundamantalRanking()
@@ -518,6 +595,11 @@ Public Class frmMain
             "|Sector#" & String.Join(";", Me.Sectors.Keys.Select(Function(s) s & "," & s))
         widget.dicSymbols = Me.SymbolNames
         widget.showFacebookBt = True
+        widget.IndexCmd = My.Settings.RankingIndexCmd
+        widget.IndexPriod = My.Settings.RankingIndexPriod
+        widget.IndexSelectGroup = My.Settings.RankingIndexSelectGroup
+        widget.OnOffSymbol = My.Settings.RankingOnOffSymbol
+        widget.HeightPictureBoxRanking = My.Settings.RankingHeight
         widget.FontName = "Tahoma"
         widget.FontSize = 9
         widget.BgColor = Color.Black
@@ -535,6 +617,15 @@ Public Class frmMain
         AddHandler widget.SendErrorMsg, AddressOf Me.AddLog
         AddHandler widget.Drag, Sub(Symbol, Color) Me.AddLog("Fundamental Ranking Drag", Symbol)
         AddHandler widget.OpenWith, Sub(Symbol) If Symbol <> "" Then Me.AddLog("Fundamental Ranking OpenWith", Symbol)
+        AddHandler widget.ItemChange, Sub()
+                                          My.Settings.RankingIndexCmd = widget.IndexCmd
+                                          My.Settings.RankingIndexPriod = widget.IndexPriod
+                                          My.Settings.RankingIndexSelectGroup = widget.IndexSelectGroup
+                                          My.Settings.RankingOnOffSymbol = widget.OnOffSymbol
+                                          My.Settings.RankingHeight = widget.HeightPictureBoxRanking
+                                      End Sub
+        AddHandler widget.EnableLoading, Sub() widget.UseWaitCursor = True
+        AddHandler widget.Disableloading, Sub() widget.UseWaitCursor = False
         AddHandler widget.ShareFB, Sub(Text, Image) Me.AddLog("Fundamental Ranking ShareFB", Text & ": a PNG of " & Convert.FromBase64String(Image).Length & " bytes")
         Me.AddPage("Fundamental Ranking", widget)
         widget.LoadControl()
@@ -559,6 +650,10 @@ Public Class frmMain
         AddHandler widget.DoubleClickColumn, Sub(Symbol, Row, Col) Me.AddLog("Warrant DoubleClickColumn", Symbol)
         AddHandler widget.Drag, Sub(Symbol, Color) Me.AddLog("Warrant Drag", Symbol)
         AddHandler widget.OpenWith, Sub(Symbol) If Symbol <> "" Then Me.AddLog("Warrant OpenWith", Symbol)
+        AddHandler widget.MouseOverColumn, Sub(Text) Me.ShowTip(widget, Text)
+        AddHandler widget.MouseLeaveColumn, Sub() Me.ttColumn.Hide(widget)
+        AddHandler widget.StartGetWs, Sub() widget.UseWaitCursor = True
+        AddHandler widget.LoadComplete, Sub() widget.UseWaitCursor = False
         Dim page As TabPage = Me.AddPage("Warrant", widget)
         Dim pages As New ComboBox With {.Dock = DockStyle.Top, .DropDownStyle = ComboBoxStyle.DropDownList}
         pages.Items.AddRange(New Object() {"Page 1", "Page 2"})

@@ -11,8 +11,33 @@ Namespace My
 
         Private Shared defaultInstance As MySettings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New MySettings), MySettings)
 
+#Region "My.Settings Auto-Save Functionality"
+#If _MyType = "WindowsForms" Then
+        Private Shared addedHandler As Boolean
+
+        Private Shared addedHandlerLockObject As New Object
+
+        <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
+        Private Shared Sub AutoSaveSettings(ByVal sender As Global.System.Object, ByVal e As Global.System.EventArgs)
+            If My.Application.SaveMySettingsOnExit Then
+                My.Settings.Save()
+            End If
+        End Sub
+#End If
+#End Region
+
         Public Shared ReadOnly Property [Default]() As MySettings
             Get
+#If _MyType = "WindowsForms" Then
+                If Not addedHandler Then
+                    SyncLock addedHandlerLockObject
+                        If Not addedHandler Then
+                            AddHandler My.Application.Shutdown, AddressOf AutoSaveSettings
+                            addedHandler = True
+                        End If
+                    End SyncLock
+                End If
+#End If
                 Return defaultInstance
             End Get
         End Property
@@ -126,6 +151,138 @@ Namespace My
             End Get
             Set(ByVal value As String)
                 Me("WarrantRiskFreeRates") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("")> _
+        Public Property FundamentalStatusMarket() As String
+            Get
+                Return CType(Me("FundamentalStatusMarket"), String)
+            End Get
+            Set(ByVal value As String)
+                Me("FundamentalStatusMarket") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("")> _
+        Public Property FundamentalStatusSymbol() As String
+            Get
+                Return CType(Me("FundamentalStatusSymbol"), String)
+            End Get
+            Set(ByVal value As String)
+                Me("FundamentalStatusSymbol") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("True")> _
+        Public Property ImpactAutoRefresh() As Boolean
+            Get
+                Return CType(Me("ImpactAutoRefresh"), Boolean)
+            End Get
+            Set(ByVal value As Boolean)
+                Me("ImpactAutoRefresh") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("")> _
+        Public Property ImpactRefreshTime() As String
+            Get
+                Return CType(Me("ImpactRefreshTime"), String)
+            End Get
+            Set(ByVal value As String)
+                Me("ImpactRefreshTime") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("0")> _
+        Public Property NvdrSymbolType() As String
+            Get
+                Return CType(Me("NvdrSymbolType"), String)
+            End Get
+            Set(ByVal value As String)
+                Me("NvdrSymbolType") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("")> _
+        Public Property FScoreSymbol() As String
+            Get
+                Return CType(Me("FScoreSymbol"), String)
+            End Get
+            Set(ByVal value As String)
+                Me("FScoreSymbol") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("")> _
+        Public Property FScoreType() As String
+            Get
+                Return CType(Me("FScoreType"), String)
+            End Get
+            Set(ByVal value As String)
+                Me("FScoreType") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("0")> _
+        Public Property RankingIndexCmd() As Integer
+            Get
+                Return CType(Me("RankingIndexCmd"), Integer)
+            End Get
+            Set(ByVal value As Integer)
+                Me("RankingIndexCmd") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("0")> _
+        Public Property RankingIndexPriod() As Integer
+            Get
+                Return CType(Me("RankingIndexPriod"), Integer)
+            End Get
+            Set(ByVal value As Integer)
+                Me("RankingIndexPriod") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("0")> _
+        Public Property RankingIndexSelectGroup() As Integer
+            Get
+                Return CType(Me("RankingIndexSelectGroup"), Integer)
+            End Get
+            Set(ByVal value As Integer)
+                Me("RankingIndexSelectGroup") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("False")> _
+        Public Property RankingOnOffSymbol() As String
+            Get
+                Return CType(Me("RankingOnOffSymbol"), String)
+            End Get
+            Set(ByVal value As String)
+                Me("RankingOnOffSymbol") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("0")> _
+        Public Property RankingHeight() As Double
+            Get
+                Return CType(Me("RankingHeight"), Double)
+            End Get
+            Set(ByVal value As Double)
+                Me("RankingHeight") = value
             End Set
         End Property
     End Class
