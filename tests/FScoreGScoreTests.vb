@@ -146,4 +146,21 @@ Public Class FScoreGScoreTests
         Assert.Null(widget.oGridList.GetColumnByName("Score"))
         window.Close()
     End Sub
+
+    <Fact>
+    Public Sub StartedProgramGivesTheDetailColumnTheWidthLeftOnThePage()
+        Dim main As frmMain = TestMarket.NewMain()
+        Try
+            main.Show()
+            Dim widget As ucFScoreGScoreAnalysis = main.tcWidgets.TabPages.Cast(Of TabPage)().Select(Function(p) p.Controls(0)).OfType(Of ucFScoreGScoreAnalysis)().Single()
+            Dim grid As StockGridList = widget.oGridList
+            Assert.True(TestMarket.Pump(Function() Part(Of ToolStrip)(widget, "ToolStrip1").Enabled))
+            Me.Await(widget, Sub() Enter(widget.ComboBox.ComboBox, "ptt"))
+
+            Assert.True(grid.ColumnWidth(2) > 70)
+            Assert.Equal(Part(Of PictureBox)(widget, "PictureBoxFGScore").Width, CInt(grid.ColumnWidth(0) + grid.ColumnWidth(1) + grid.ColumnWidth(2)))
+        Finally
+            main.Dispose()
+        End Try
+    End Sub
 End Class

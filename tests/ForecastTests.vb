@@ -179,4 +179,23 @@ Public Class ForecastTests
         Assert.False(Part(Of Button)(widget, "BtNext").Enabled)
         Assert.Empty(main.lstLog.Items.Cast(Of String)())
     End Sub
+
+    <Fact>
+    Public Sub PageShowsTheWaitCursorWhileItsRequestIsOutAlsoWhenItFails()
+        Dim main As frmMain = TestMarket.NewMain()
+        Dim widget As prjForecast.wcForecast = main.AddForecastPage()
+        Dim grid As clsGridList.clsGridList = Part(Of clsGridList.clsGridList)(widget, "oGridlist")
+        ' The service stopped: the failed request clears the wait cursor as well.
+        widget.Url = "http://127.0.0.1:9/Service.asmx"
+        Enter(widget.ComboBox, "aot")
+        Assert.True(widget.UseWaitCursor)
+        Assert.True(TestMarket.Pump(Function() Not widget.UseWaitCursor))
+        Assert.True(Logged(main, "WebServices_ReturnValueCompleted"))
+
+        widget.Url = main.ServiceUrl
+        Enter(widget.ComboBox, "ptt")
+        Assert.True(widget.UseWaitCursor)
+        Assert.True(TestMarket.Pump(Function() Not widget.UseWaitCursor))
+        Assert.Equal("Yuanta Securities", grid.TextMatrix(5, 2))
+    End Sub
 End Class

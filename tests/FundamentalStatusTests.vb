@@ -132,4 +132,20 @@ Public Class FundamentalStatusTests
         Assert.Equal("", Me.Status(widget, "3").ControlsStatus.lblLevel.Text)
         Assert.Equal("", widget.SymbolList)
     End Sub
+
+    <Fact>
+    Public Sub DoubleClickOnGScoreOpensTheScorePageOnTheSymbolsGScore()
+        Dim main As frmMain = Nothing
+        Dim widget As ucFundamentalStatus = Me.NewPage(main)
+        Dim score As F_Score_G_Score_Analysis.ucFScoreGScoreAnalysis = main.AddFScoreGScorePage()
+        Dim loaded As Func(Of Boolean) = Function() Part(Of ToolStrip)(score, "ToolStrip1").Enabled
+        Assert.True(TestMarket.Pump(loaded))
+        Me.LoadSymbol(main, widget, "KBANK")
+
+        Raise(Me.Status(widget, "2").ControlsStatus.lblValue, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
+        Assert.Same(score.Parent, main.tcWidgets.SelectedTab)
+        Assert.True(TestMarket.Pump(Function() score.oGridList.Rows > 0 AndAlso loaded()))
+        Assert.Equal({"KBANK", "13", "G-Score"}, {score.SymbolList, score.TypeList, score.oGridList.TextMatrix(0, 0)})
+        Assert.StartsWith("Total G-Score", score.oGridList.TextMatrix(score.oGridList.Rows, 0))
+    End Sub
 End Class

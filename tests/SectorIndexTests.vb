@@ -116,4 +116,39 @@ Public Class SectorIndexTests
         Assert.Equal({"91000000", "11300000"}, Row(grid, 3).Skip(6).ToArray())
         Assert.Empty(main.lstLog.Items.Cast(Of String)())
     End Sub
+
+    <Fact>
+    Public Sub HoverOnASectorShowsItInTheMainAppsTooltipUntilTheMouseLeaves()
+        Dim main As frmMain = Nothing
+        Dim widget As prjSectorIndex.wcSectorIndex = Me.LoadPage(main)
+        Dim grid As StockGridList = widget.oGridList
+        ' The window Mono's ToolTip shows its text in.
+        Dim tip As Control = Part(Of Control)(main.ttColumn, "tooltip_window")
+
+        Raise(widget.PictureBox, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, grid.GetCellLeft(3, 1) + 5, grid.GetCellTop(3, 1) + 5, 0))
+        Assert.True(tip.Visible)
+        Assert.Equal("BANK", tip.Text)
+        Raise(widget.PictureBox, "OnMouseLeave", EventArgs.Empty)
+        Assert.False(tip.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub ChosenSectorIsSavedWhenTheAppShutsDown()
+        Dim main As frmMain = Nothing
+        Dim widget As prjSectorIndex.wcSectorIndex = Me.LoadPage(main)
+        Me.Click(widget, 4, 1)
+        Enter(widget.ComboBox, "food")
+        Assert.True(TestMarket.Pump(Function() widget.oGridList.TextMatrix(4, 1) = "FOOD" AndAlso Part(Of Boolean)(widget, "FlagGetWS")))
+
+        ' The app's Shutdown, as its main form closes; the save is seen and stopped before it reaches the disk.
+        Dim saved As String = Nothing
+        Dim onSaving As System.Configuration.SettingsSavingEventHandler = Sub(sender, e)
+                                                                              saved = prjMainApp.My.MySettings.Default.SectorList
+                                                                              e.Cancel = True
+                                                                          End Sub
+        AddHandler prjMainApp.My.MySettings.Default.SettingsSaving, onSaving
+        GetType(ApplicationServices.WindowsFormsApplicationBase).GetMethod("OnShutdown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(prjMainApp.My.MyProject.Application, Nothing)
+        RemoveHandler prjMainApp.My.MySettings.Default.SettingsSaving, onSaving
+        Assert.Equal("AGRI;BANK;FOOD;ENERG;ICT;;;", saved)
+    End Sub
 End Class

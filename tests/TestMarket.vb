@@ -28,8 +28,9 @@ Public Module TestMarket
     End Property
 
     ''' <summary>A main form joined to the test market, its lists loaded, without the feed, which would move the prices
-    ''' the tests read.</summary>
+    ''' the tests read; the user settings as a first start has them, whatever an earlier test's widgets saved.</summary>
     Public Function NewMain() As prjMainApp.frmMain
+        prjMainApp.My.MySettings.Default.Reload()
         Dim main As New prjMainApp.frmMain With {.ServiceUrl = ServiceUrl, .FeedUrl = ""}
         main.LoadLists()
         Return main
