@@ -61,8 +61,7 @@ Public Class frmMain
 
     ''' <summary>
     ''' Shows the text a widget raises with MouseOverColumn in the tooltip, near the mouse over that widget; its
-    ''' MouseLeaveColumn hides it. A widget shows the wait cursor while its request is out (StartGetWs or EnableLoading
-    ''' up to LoadComplete or Disableloading, raised also when the request failed).
+    ''' MouseLeaveColumn hides it.
     ''' </summary>
     Private Sub ShowTip(ByVal widget As Control, ByVal Text As String)
         Me.ttColumn.Show(Text, widget, widget.PointToClient(Cursor.Position) + New Size(12, 16))
