@@ -129,6 +129,22 @@ Public Class SectorIndexTests
     End Sub
 
     <Fact>
+    Public Sub AnEmptyTextHidesTheMainAppsTooltip()
+        Dim main As frmMain = TestMarket.NewMain()
+        Dim widget As prjPercentNvdrTradeValueRanking.ucPercentNvdrTradeValueRanking = main.AddPercentNvdrTradeValueRankingPage()
+        Dim grid As StockGridList = widget.oGridList
+        Assert.True(TestMarket.Pump(Function() grid.Rows > 2))
+        Dim tip As Control = Part(Of Control)(main.ttColumn, "tooltip_window")
+
+        ' %NVDR Trade Value raises its header's "Symbol", then an empty text over a data cell.
+        Raise(widget.PictureBox, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, grid.GetCellLeft(1, 2) + 5, grid.GetCellTop(1, 2) + 5, 0))
+        Assert.True(tip.Visible)
+        Assert.Equal("Symbol", tip.Text)
+        Raise(widget.PictureBox, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, grid.GetCellLeft(2, 2) + 5, grid.GetCellTop(2, 2) + 5, 0))
+        Assert.False(tip.Visible)
+    End Sub
+
+    <Fact>
     Public Sub ChosenSectorIsSavedWhenTheAppShutsDown()
         Dim main As frmMain = Nothing
         Dim widget As prjSectorIndex.wcSectorIndex = Me.LoadPage(main)

@@ -60,11 +60,15 @@ Public Class frmMain
     End Function
 
     ''' <summary>
-    ''' Shows the text a widget raises with MouseOverColumn in the tooltip, near the mouse over that widget; its
-    ''' MouseLeaveColumn hides it.
+    ''' Shows the text a widget raises with MouseOverColumn in the tooltip, near the mouse over that widget, for the
+    ''' tooltip's usual time; an empty text or its MouseLeaveColumn hides it.
     ''' </summary>
     Private Sub ShowTip(ByVal widget As Control, ByVal Text As String)
-        Me.ttColumn.Show(Text, widget, widget.PointToClient(Cursor.Position) + New Size(12, 16))
+        If Text = "" Then
+            Me.ttColumn.Hide(widget)
+        Else
+            Me.ttColumn.Show(Text, widget, widget.PointToClient(Cursor.Position) + New Size(12, 16), Me.ttColumn.AutoPopDelay)
+        End If
     End Sub
 
     Public Function AddMostActiveByPeriodPage() As prjMostActiveByPeriod.wcMostActiveByPeriod
