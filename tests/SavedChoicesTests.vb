@@ -44,4 +44,36 @@ Public Class SavedChoicesTests
         Assert.Equal({"SPA", "AU", "BE8"}, Enumerable.Range(2, 3).Select(Function(r) nvdr.oGridList.TextMatrix(r, 2)).ToArray())
         Assert.Equal({"False", "15"}, {CStr(impact.AutoRefresh), impact.RefreshTime})
     End Sub
+
+    <Fact>
+    Public Sub InfographicLeftOffStaysOffThroughTwoRestarts()
+        Dim main As frmMain = TestMarket.NewMain()
+        For start As Integer = 1 To 3
+            Assert.NotEqual(IntPtr.Zero, main.Handle)
+            Dim ranking As FundamantalRanking.ucFundamantalRanking = main.AddFundamentalRankingPage()
+            Assert.True(TestMarket.Pump(Function() ranking.ToolStrip1.Enabled AndAlso Not Part(Of Boolean)(ranking, "bGetWS")))
+            Assert.Equal(start > 1, ranking.SplitContainer1.Panel1Collapsed)
+            If start = 1 Then ranking.ToolStripButton1.PerformClick()
+            Assert.Equal("Off", ranking.ToolStripButton1.Text)
+            main = New frmMain With {.ServiceUrl = TestMarket.ServiceUrl, .FeedUrl = ""}
+            main.LoadLists()
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ASaveKeepsTheSettingsThatWereNotChanged()
+        Dim settings As prjMainApp.My.MySettings = prjMainApp.My.MySettings.Default
+        Try
+            TestMarket.NewMain()
+            settings.NvdrSymbolType = "mai"
+            settings.Save()
+            settings.Reload()
+            Assert.Equal({"mai", "SET;mai", "AGRI;BANK;;ENERG;ICT"}, {settings.NvdrSymbolType, settings.Markets, settings.SectorList})
+        Finally
+            ' The file Mono's settings provider saved to goes, for the other tests.
+            IO.File.Delete(CStr(GetType(System.Configuration.ApplicationSettingsBase).Assembly.GetType("System.Configuration.CustomizableFileSettingsProvider") _
+                .GetProperty("UserLocalFullPath", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)))
+            settings.Reload()
+        End Try
+    End Sub
 End Class

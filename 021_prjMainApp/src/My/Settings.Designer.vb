@@ -26,6 +26,15 @@ Namespace My
 #End If
 #End Region
 
+        ''' <summary>
+        ''' Mono saves a setting that still holds its default as an empty value: each setting is given its own value first.
+        ''' </summary>
+        Private Sub KeepEveryValue(ByVal sender As Object, ByVal e As Global.System.ComponentModel.CancelEventArgs) Handles Me.SettingsSaving
+            For Each value As Global.System.Configuration.SettingsPropertyValue In Me.PropertyValues
+                value.PropertyValue = value.PropertyValue
+            Next
+        End Sub
+
         Public Shared ReadOnly Property [Default]() As MySettings
             Get
 #If _MyType = "WindowsForms" Then
@@ -265,7 +274,7 @@ Namespace My
         End Property
 
         <Global.System.Configuration.UserScopedSettingAttribute(), _
-         Global.System.Configuration.DefaultSettingValueAttribute("False")> _
+         Global.System.Configuration.DefaultSettingValueAttribute("True")> _
         Public Property RankingOnOffSymbol() As String
             Get
                 Return CType(Me("RankingOnOffSymbol"), String)
