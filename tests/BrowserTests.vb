@@ -88,10 +88,10 @@ Public Class BrowserTests
         Dim main As frmMain = NewMainWithoutService()
         Dim browser As ucWebBrowserWebView2 = OpenBrowser(main)
         Dim content As String = ""
-        browser.SetDocumentText("<html><head><title>Note</title></head><body><h1>Hello</h1>a &amp; b<script>x()</script></body></html>")
+        browser.SetDocumentText("<html><head><title>Note</title></head><body><h1>Hello</h1>a &amp; b<br>""C:\new""<script>x()</script></body></html>")
         AddHandler browser.NavigationCompleted, Sub(sender, e, text) content = text
         Pump(Function() content <> "")
-        Assert.Equal("Hello" & vbLf & "a & b", content)
+        Assert.Equal("Hello" & vbLf & "a & b" & vbLf & """C:\new""", content)
         Assert.Contains(main.lstLog.Items.Cast(Of String)(), Function(line) line.EndsWith("ItemChanged: about:blank  Note"))
         main.Close()
     End Sub

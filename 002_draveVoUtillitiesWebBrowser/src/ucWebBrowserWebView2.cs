@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Reflection;
 using System.Text;
+using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using System.Reflection;
 using System.Data;
@@ -146,6 +147,7 @@ namespace draveVo.Utillities.WebBrowser
         }
 
         private WebView2 oWebView2;
+        private bool bIsWebView2CreateFailed;
         private bool _IsWebSecurityEnabled = true;
         public bool IsWebSecurityEnabled
         {
@@ -232,6 +234,8 @@ namespace draveVo.Utillities.WebBrowser
                 };
 
 
+                this.oWebView2.CoreWebView2InitializationCompleted += oWebView21_CoreWebView2InitializationCompleted;
+
                 // Thêm control vào giao diện chính
                 this.pnlMain.Controls.Add(this.oWebView2);
 
@@ -247,6 +251,7 @@ namespace draveVo.Utillities.WebBrowser
             }
             catch (Exception ex)
             {
+                bIsWebView2CreateFailed = true;
                 DetectErrorMsg(MethodBase.GetCurrentMethod().ToString(), ex.Message.ToString(), ex);
             }
         }
@@ -425,7 +430,7 @@ namespace draveVo.Utillities.WebBrowser
                     DetectErrorMsg(MethodBase.GetCurrentMethod().ToString(), "this.btnForward is null", null);
                 }
 
-                // With no Source yet, the address box is left as it is; only a null control gives
+                // With no Source yet, the address box is left as it is; only a failed creation gives
                 // the Edge install message.
                 if (this.oWebView2 is not null && this.oWebView2.Source is not null)
                 {
@@ -434,7 +439,7 @@ namespace draveVo.Utillities.WebBrowser
                         SetControlText(this.cmbUrl, this.oWebView2.Source.ToString());
                     }
                 }
-                else if(this.oWebView2 is null)
+                else if(this.oWebView2 is null && bIsWebView2CreateFailed)
                 {
                     DetectErrorMsg(MethodBase.GetCurrentMethod().ToString(), "this.oWebView2 is null [Please install or update Microsoft Edge to the latest version to continue!!!]", null);
                     SetInformationMsg("Please install or update Microsoft Edge to the latest version to continue!!!\n\nกรุณาทำการ ติดตั้ง หรือ อัพเดท Microsoft Edge เป็นเวอร์ชันล่าสุดก่อนการเข้าใช้งาน!!!");
@@ -443,8 +448,9 @@ namespace draveVo.Utillities.WebBrowser
                 if (this.oWebView2 is not null)
                 {
                     // Settings, navigation events and injected scripts are all attached in this
-                    // handler; if initialisation has already completed when Load runs, this event
-                    // may not be raised again.
+                    // handler; it is also attached when the control is created, so it is removed
+                    // first to keep a single subscription.
+                    oWebView2.CoreWebView2InitializationCompleted -= oWebView21_CoreWebView2InitializationCompleted;
                     oWebView2.CoreWebView2InitializationCompleted += oWebView21_CoreWebView2InitializationCompleted;
                 }
             }
@@ -575,7 +581,7 @@ namespace draveVo.Utillities.WebBrowser
                     this.oWebView2.CoreWebView2.Settings.IsZoomControlEnabled = AllowZoom;
                     this.oWebView2.CoreWebView2.Settings.AreDefaultContextMenusEnabled = AllowRightClick;
                     this.oWebView2.CoreWebView2.Settings.AreDevToolsEnabled = AllowDevToolsEnabled;
-                    this.oWebView2.CoreWebView2.Settings.AreDefaultScriptDialogsEnabled = AreScriptErrorsSuspended;
+                    this.oWebView2.CoreWebView2.Settings.AreDefaultScriptDialogsEnabled = !AreScriptErrorsSuspended;
                     this.oWebView2.CoreWebView2.Settings.IsWebMessageEnabled = IsWebSecurityEnabled;
                     this.oWebView2.CoreWebView2.Settings.IsStatusBarEnabled = IsStatusBarEnabled;
                 }
@@ -1238,7 +1244,10 @@ namespace draveVo.Utillities.WebBrowser
                 string documentBodyText = await oWebView2.CoreWebView2.ExecuteScriptAsync(script);
 
                 // Clean up the result if needed (optional)
-                documentBodyText = documentBodyText.Trim('"').Replace("\\n", "\n").Replace("\\\"", "\"");
+                if (documentBodyText.Length >= 2 && documentBodyText.StartsWith("\"") && documentBodyText.EndsWith("\""))
+                {
+                    documentBodyText = Regex.Unescape(documentBodyText.Substring(1, documentBodyText.Length - 2));
+                }
 
                 // Fire the event with the content
                 NavigationCompleted?.Invoke(sender, e, documentBodyText);
