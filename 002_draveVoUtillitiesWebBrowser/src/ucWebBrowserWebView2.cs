@@ -5,7 +5,6 @@ using System.Reflection;
 using System.Text;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
-using System.Reflection;
 using System.Data;
 using System.Diagnostics;
 using System.Drawing;
@@ -478,8 +477,8 @@ namespace draveVo.Utillities.WebBrowser
                     string[] lst = null;
 
 
-                    // This first split result is overwritten at line 484 and never used; the
-                    // target is built from the slash split below.
+                    // This first split result is overwritten below and never used; the target
+                    // is built from the slash split.
                     lst = e.Uri.ToString().Split(new string[] { "/null/" }, StringSplitOptions.None);
                     strWebURL = lst[0];
 
@@ -598,8 +597,8 @@ namespace draveVo.Utillities.WebBrowser
                 }
 
                 // The Enter script is injected only when AllowPreviewKeyDown is already true at
-                // init time; setting it later still gates raising the event at line 352, but no
-                // script sends the message.
+                // init time; setting it later still gates raising the event in
+                // CoreWebView2_WebMessageReceived, but no script sends the message.
                 if (AllowPreviewKeyDown && oWebView2 is not null && oWebView2.CoreWebView2 is not null)
                 {
                     // The injected script runs in every new document, including reloads and later
