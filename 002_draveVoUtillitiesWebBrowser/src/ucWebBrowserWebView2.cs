@@ -233,6 +233,8 @@ namespace draveVo.Utillities.WebBrowser
                 };
 
 
+                // Settings, navigation events and injected scripts are all attached in this handler;
+                // it is attached before the core starts, so it runs however long creation takes.
                 this.oWebView2.CoreWebView2InitializationCompleted += oWebView21_CoreWebView2InitializationCompleted;
 
                 // Thêm control vào giao diện chính
@@ -442,15 +444,6 @@ namespace draveVo.Utillities.WebBrowser
                 {
                     DetectErrorMsg(MethodBase.GetCurrentMethod().ToString(), "this.oWebView2 is null [Please install or update Microsoft Edge to the latest version to continue!!!]", null);
                     SetInformationMsg("Please install or update Microsoft Edge to the latest version to continue!!!\n\nกรุณาทำการ ติดตั้ง หรือ อัพเดท Microsoft Edge เป็นเวอร์ชันล่าสุดก่อนการเข้าใช้งาน!!!");
-                }
-
-                if (this.oWebView2 is not null)
-                {
-                    // Settings, navigation events and injected scripts are all attached in this
-                    // handler; it is also attached when the control is created, so it is removed
-                    // first to keep a single subscription.
-                    oWebView2.CoreWebView2InitializationCompleted -= oWebView21_CoreWebView2InitializationCompleted;
-                    oWebView2.CoreWebView2InitializationCompleted += oWebView21_CoreWebView2InitializationCompleted;
                 }
             }
             catch (Exception ex)
