@@ -19,6 +19,9 @@ Public Class wcForecast
     Dim WithEvents oGridlist As clsGridList.clsGridList
     Private oGridlist2 As clsGridList.clsGridList
     Private gDC As Graphics
+    Private gDCGrid As Graphics
+    Private gDCGrid2 As Graphics
+    Private m_RequestedSymbol As String = ""
     Dim loaded As Boolean
     Dim FlagMouseWheel As Boolean
     Dim FlagKeyDown As Boolean
@@ -191,8 +194,10 @@ Public Class wcForecast
         Set(ByVal value As System.Drawing.Color)
             If (m_FontHeaderColor <> value) Then
                 m_FontHeaderColor = value
-                SetFontHeaderColor()
-                PictureBox1.Refresh()
+                If (loaded) Then
+                    SetFontHeaderColor()
+                    PictureBox1.Refresh()
+                End If
             End If
         End Set
     End Property
@@ -219,8 +224,10 @@ Public Class wcForecast
         Set(ByVal value As System.Drawing.Color)
             If (m_HeaderBgColor <> value) Then
                 m_HeaderBgColor = value
-                SetHeaderBgColor()
-                PictureBox1.Refresh()
+                If (loaded) Then
+                    SetHeaderBgColor()
+                    PictureBox1.Refresh()
+                End If
             End If
         End Set
     End Property
@@ -604,8 +611,8 @@ Public Class wcForecast
         If Not loaded Then
             Call GetDC()
             'get gDC Form Picturebox Handle
-            oGridlist.gDC = System.Drawing.Graphics.FromHwnd(PictureBox1.Handle)
-            oGridlist2.gDC = System.Drawing.Graphics.FromHwnd(PictureBox1.Handle)
+            oGridlist.gDC = gDCGrid
+            oGridlist2.gDC = gDCGrid2
             ComboBox_AutoComplete.Top = 0
             ComboBox_AutoComplete.Left = 0
             ' Sample texts measured by SetMinColumnWidth to get minimum column widths. They are
@@ -753,9 +760,14 @@ Public Class wcForecast
 
     Private Sub GetDC()
         Try
+            If gDC IsNot Nothing Then gDC.Dispose()
+            If gDCGrid IsNot Nothing Then gDCGrid.Dispose()
+            If gDCGrid2 IsNot Nothing Then gDCGrid2.Dispose()
             gDC = System.Drawing.Graphics.FromHwnd(PictureBox1.Handle)
-            oGridlist.gDC = System.Drawing.Graphics.FromHwnd(PictureBox1.Handle)
-            oGridlist2.gDC = System.Drawing.Graphics.FromHwnd(PictureBox1.Handle)
+            gDCGrid = System.Drawing.Graphics.FromHwnd(PictureBox1.Handle)
+            gDCGrid2 = System.Drawing.Graphics.FromHwnd(PictureBox1.Handle)
+            oGridlist.gDC = gDCGrid
+            oGridlist2.gDC = gDCGrid2
 
         Catch ex As Exception
             RaiseEvent SendErrorMsg("GetDC", ex.Message)
@@ -1073,8 +1085,9 @@ Public Class wcForecast
             If FlagGetWs = True And SymbolList <> "" Then
                 ComboBox_AutoComplete.Enabled = False
                 ' One request is allowed in flight. The flag stays False until the completion
-                ' handler's Finally, so repeated symbol changes during a load are ignored. The
+                ' handler's Finally, so a symbol changed during a load is requested once it ends. The
                 ' argument is "SYMBOL|ids", where ids are the excluded news categories.
+                m_RequestedSymbol = m_SymbolList
                 WebServices.ReturnValueAsync(m_KeyAuth, "095", m_SymbolList & "|" & InitialCategoryNews())
                 FlagGetWs = False
                 RaiseEvent StartGetWs(m_SymbolList, "SET")
@@ -1091,6 +1104,7 @@ Public Class wcForecast
     Dim strSplitDestForecast() As String = Nothing
     Dim arrDate As New List(Of Date)
     Try
+        If m_RequestedSymbol <> m_SymbolList Then Return
         GetDC()
         arrForecast.Clear()
         ' A new symbol always starts on the first page of brokers.
@@ -1099,9 +1113,10 @@ Public Class wcForecast
         'Get Result
         strTemp = Split(strDestForecast, "|")
         item = Split(strTemp(1), ";")
-        If item.Length > 1 AndAlso item(0) <> "" Then
+        If item.Length > 0 AndAlso item(0) <> "" Then
             Try
                 For i = 0 To item.Length - 1
+                    If item(i) = "" Then Continue For
                     obj = New clsForecast
                     strSplitDestForecast = Split(item(i), "#")
                     With obj
@@ -1204,10 +1219,11 @@ Public Class wcForecast
     Catch ex As Exception
         RaiseEvent SendErrorMsg("Sub WebServices_ReturnValueCompleted", ex.Message)
     Finally
-        RaiseEvent LoadComplete(m_SymbolList, "SET")
+        RaiseEvent LoadComplete(m_RequestedSymbol, "SET")
         FlagGetWs = True
         ComboBox_AutoComplete.Enabled = True
         ComboBox_AutoComplete.SelectionLength = 0
+        If m_RequestedSymbol <> m_SymbolList AndAlso CheckInAutoComplete(m_SymbolList) Then Call GetWebSerVices()
     End Try
     End Sub
     Private Sub SortForecastByDate(ByVal strSort As List(Of Date))
