@@ -461,7 +461,9 @@ Public Class wcSectorIndex
             If Me.m_URL <> value Then
                 Me.m_URL = value
                 ws.Url = m_URL
-                load_ws.Url = m_URL
+                If load_ws IsNot Nothing Then
+                    load_ws.Url = m_URL
+                End If
             End If
         End Set
     End Property
@@ -1389,6 +1391,9 @@ Public Class wcSectorIndex
     Private Sub GetDC()
         ' A new Graphics is taken on each call because the picture box handle can change, for
         ' example after a resize.
+        If gDC IsNot Nothing Then
+            gDC.Dispose()
+        End If
         gDC = System.Drawing.Graphics.FromHwnd(PictureBox1.Handle)
     End Sub
 
@@ -1598,6 +1603,7 @@ Public Class wcSectorIndex
                 arr = Split(result, "|")
                 For i = 0 To arr.Length - 1
                     If arr(i) <> "" Then
+                        _sector = New Sector
                         value = Split(arr(i), ";")
                         _sector.a = value(0)
                         _sector.Index = value(1)
