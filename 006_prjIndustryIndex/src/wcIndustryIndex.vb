@@ -860,7 +860,7 @@ Public Class wcIndustryIndex
     ''' </summary>
     Private Sub SetMinColumnWidth()
         Dim i, j, k, m As Integer
-        Dim oFont As Font
+        Dim oFont As Font = Nothing
         Dim oTextSize As SizeF
         Dim oTempGraphic As Graphics
         Try
@@ -883,6 +883,7 @@ Public Class wcIndustryIndex
             End If
 
             If DisplayIndustryMAI Then
+                oTempGraphic.Dispose()
                 oTempGraphic = Nothing
                 oTempGraphic = Graphics.FromHwnd(PictureBox2.Handle)
                 If DisplayVolume Then
@@ -899,6 +900,9 @@ Public Class wcIndustryIndex
             End If
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub SetMinColumnWidth ", ex.Message)
+        Finally
+            If Not oTempGraphic Is Nothing Then oTempGraphic.Dispose()
+            If Not oFont Is Nothing Then oFont.Dispose()
         End Try
     End Sub
 
@@ -1118,7 +1122,7 @@ Public Class wcIndustryIndex
                         End If
                         value = CDbl(strValue)
 
-                        preValue = 0.0
+                        preValue = 0.0 : chgPercent = 0.0
 
                         ' Same field-to-row mapping as IM: field 5 goes to key "1" and row 2.
                         If dictPrevSET.ContainsKey(CStr(i - 4)) Then
@@ -1213,7 +1217,7 @@ Public Class wcIndustryIndex
                             ByRef oTempGridlist As StockGridList, _
                             ByRef oTempPictureBox As PictureBox)
         Try
-            Dim graphic As Graphics = Graphics.FromHwnd(oTempPictureBox.Handle)
+            Using graphic As Graphics = Graphics.FromHwnd(oTempPictureBox.Handle)
 
             ' Only a changed colour is stored and drawn, so repeating the same colour costs no
             ' repaint.
@@ -1221,6 +1225,7 @@ Public Class wcIndustryIndex
                 oTempGridlist.ForeColorMatrix(R, C) = Color
                 oTempGridlist.DrawCell(R, C, graphic)
             End If
+            End Using
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub RefreshFontColor ", ex.Message)
         End Try
@@ -1232,13 +1237,14 @@ Public Class wcIndustryIndex
                                ByRef oTempGridlist As StockGridList, _
                                ByRef oTempPictureBox As PictureBox)
         Try
-            Dim graphic As Graphics = Graphics.FromHwnd(oTempPictureBox.Handle)
+            Using graphic As Graphics = Graphics.FromHwnd(oTempPictureBox.Handle)
 
             ' Only a changed background is stored and drawn.
             If Not oTempGridlist.BackColorMatrix(R, C) = Color Then
                 oTempGridlist.BackColorMatrix(R, C) = Color
                 oTempGridlist.DrawCell(R, C, graphic)
             End If
+            End Using
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub RefreshFontColor ", ex.Message)
         End Try
@@ -1272,6 +1278,7 @@ Public Class wcIndustryIndex
                 ' The raw value is stored, not the two-decimal form used for the comparison.
                 oTempGridlist.TextMatrix(R, C) = Value
                 oTempGridlist.DrawCell(R, C, graphic)
+                graphic.Dispose()
             End If
 
         Catch ex As Exception
@@ -1449,7 +1456,7 @@ Public Class wcIndustryIndex
                     ' A zero previous index gives zero change and zero percent, which avoids
                     ' dividing by zero.
                     If CDbl(strIndustryIdx) = 0 Then
-                        NewValue = CDbl(strIndustryIdx)
+                        NewValue = CDbl(arrData(2))
                         ChgNum = 0.0
                         ChgPercentNum = 0.0
                     Else
