@@ -207,10 +207,12 @@ Public Class frmRanking
     End Sub
 
     Private Sub frmRanking_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
-        ' The window is hidden instead of closed so that it can be shown again with its grid and
-        ' remembered keys intact; the host must dispose it itself.
-        Me.Hide()
-        e.Cancel = True
+        ' When the user closes it, the window is hidden instead of closed so that it can be shown
+        ' again with its grid and remembered keys intact; the host must dispose it itself.
+        If e.CloseReason = CloseReason.UserClosing Then
+            Me.Hide()
+            e.Cancel = True
+        End If
     End Sub
 
     Private Sub frmRanking_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseWheel
@@ -261,6 +263,10 @@ Public Class frmRanking
         Try
             ' The request is asynchronous and the rows arrive in ws_ReturnValueCompleted. The
             ' parameter string joins symbol, value id and market type with "|" in that order.
+            ' A fresh proxy is used for each request so that replies to earlier requests are not
+            ' handled.
+            ws = New TorneRel.Libraries.WebService.wsRef.Service
+            InitialWebService()
             ws.ReturnValueAsync(wcFund.KeyAuth, "0116", m_Symbol & "|" & m_ValueId & "|" & m_MarketType)
         Catch ex As Exception
             Throw New Exception("Sub GetWebService Ranking", ex)
@@ -277,6 +283,8 @@ Public Class frmRanking
                 Me.Text = TextTitle & "No data."
             End If
         Catch ex As Exception
+            ClearGrid()
+            Me.Text = TextTitle & "No data."
         Finally
             ' These steps run whether or not drawing failed, so the wait cursor is always cleared.
             ' Scroll bar visibility is read after DrawData and the refresh, so it reflects the new
