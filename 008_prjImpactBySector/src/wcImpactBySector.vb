@@ -147,6 +147,7 @@ Public Class wcImpactBySector
         Try
 
             ' gDC draws onto PictureBox1 and is used by DrawCell and MeasureString.
+            If gDC IsNot Nothing Then gDC.Dispose()
             gDC = Graphics.FromHwnd(PictureBox1.Handle)
 
         Catch ex As Exception
