@@ -128,7 +128,6 @@ Public Class ucPercentNvdrTradeValueRanking
     End Sub
     Private Sub SetCBColor()
         Try
-            Me.BackColor = oComboBoxColor
             ToolStripComboBox1.BackColor = oComboBoxColor
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString, ex)
@@ -358,6 +357,8 @@ Public Class ucPercentNvdrTradeValueRanking
             Next
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub SetMinColumnWidth ", ex.Message)
+        Finally
+            oFont.Dispose()
         End Try
     End Sub
     Private Sub SetNothingDataInTable()
@@ -385,6 +386,7 @@ Public Class ucPercentNvdrTradeValueRanking
             Try
                 ws_date.ReturnValueAsync(KeyAuth, "0128", "")
             Catch ex As Exception
+                bGetWS = False
                 AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString, ex)
             End Try
         End If
@@ -416,6 +418,8 @@ Public Class ucPercentNvdrTradeValueRanking
                 RaiseEvent StartGetWs(SaveSymbolType, "SET")
                 RaiseEvent EnableLoading()
             Catch ex As Exception
+                bGetWS = False
+                EnableTool()
                 AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString, ex)
             End Try
         End If
@@ -1014,6 +1018,7 @@ Public Class ucPercentNvdrTradeValueRanking
     Private Sub btnPrev_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrev.Click
         Dim strdatetime As String = "" 'date
 
+        If bGetWS Then Return
         Try
             currentIDX += 1
             If currentIDX > 4 Then
@@ -1043,6 +1048,7 @@ Public Class ucPercentNvdrTradeValueRanking
     Private Sub btnNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNext.Click
         Dim strdatetime As String = "" 'date
 
+        If bGetWS Then Return
         Try
             ' Stepping forward to 0 asks for current data with an empty date, not for
             ' ArrDateTimePrav(0). The label still shows that first date.
