@@ -230,6 +230,7 @@ End Property
             End If
             ' The background is filled first so the border and text are drawn on top of it.
             g.FillRectangle(bgColor, displayCellRect)
+            bgColor.Dispose()
             If Border Then
                 pCtrl.DrawCellBorder(g, displayCellRect, Me.BorderColor, Me.BorderModified)
             End If
