@@ -72,6 +72,8 @@ Public Class GridRow
             g.SmoothingMode = SmoothingMode.AntiAlias
             g.DrawRectangle(leftLinePen, displayRect)
             pCtrl.DrawCellText(g, displayRect, Me.Text, Me.FontStyle, Me.ForeColor, Me.TextAlign, "")
+            bgColor.Dispose()
+            leftLinePen.Dispose()
 
         End If
     End Sub
