@@ -821,6 +821,8 @@ nextItem:
                     ActiveCombo.Font = pGrid.ActiveCell.FontStyle
                     ActiveCombo.Show()
                     ActiveCombo.Focus()
+                Else
+                    ActiveCombo.Hide()
                 End If
 
             Else
@@ -888,6 +890,7 @@ nextItem:
                 RaiseEvent TextChangedWithEnter(pGrid.ActiveCell.RowIndex, pGrid.ActiveCell.ColumnIndex, ActiveCell.Text)
                 ActiveCombo.Hide()
             Case Keys.Space
+                e.SuppressKeyPress = True
                 Dim RowIndex As Integer = pGrid.ActiveCell.RowIndex
                 Dim ColumnIndex As Integer = pGrid.ActiveCell.ColumnIndex
                 If RowIndex < pGrid.Rows.Count Then
