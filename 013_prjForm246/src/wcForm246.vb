@@ -909,10 +909,6 @@ Public Class wcForm246
                     ComboBox1.Enabled = True
                     ComboBox1.Focus()
                     ClearGridlist()
-                    oGridlist.Border = False
-                    oGridlist.AddItem("")
-                    oGridlist.TextMatrix(1, 3) = "No Data"
-                    oGridlist.ForeColorMatrix(1, 3) = m_NorMalColor
 
                     PictureBox1.Refresh()
                     FlagMouseWheel = False
@@ -973,10 +969,6 @@ Public Class wcForm246
                     ComboBox1.Enabled = True
                     ComboBox1.Focus()
                     ClearGridlist()
-                    oGridlist.Border = False
-                    oGridlist.AddItem("")
-                    oGridlist.TextMatrix(1, 3) = "No Data"
-                    oGridlist.ForeColorMatrix(1, 3) = m_NorMalColor
                     PictureBox1.Refresh()
                     FlagMouseWheel = False
                 End If
@@ -1048,8 +1040,8 @@ Public Class wcForm246
     End Sub
     Private Sub SetMinColumnWidth()
         Dim sizeF As SizeF
-        Dim Graphic As Graphics
-        Dim font As Font
+        Dim Graphic As Graphics = Nothing
+        Dim font As Font = Nothing
         Try
             Graphic = Graphics.FromHwnd(PictureBox1.Handle)
             ' Measured with m_FontSize, the size the grid uses. Any change of font name or size
@@ -1059,9 +1051,11 @@ Public Class wcForm246
                 sizeF = Graphic.MeasureString(arrTextColumn(I), font) 'find width of the string
                 arrMinWidthColumn(I) = sizeF.Width
             Next
-            font.Dispose()
         Catch ex As Exception
             RaiseEvent SendErrorMsg("SetMinColumnWidth", ex.Message)
+        Finally
+            If font IsNot Nothing Then font.Dispose()
+            If Graphic IsNot Nothing Then Graphic.Dispose()
         End Try
     End Sub
     Private Sub oGridlist_MouseLeave(Row As Long, Col As Long) Handles oGridlist.MouseLeave
