@@ -148,7 +148,7 @@ Public Class ucFScoreGScoreAnalysis
                 m_UpColor = value
                 If bLoaded Then
                     SetFontColor()
-                    oGridListmark.ForeColorMatrix(1, 1) = m_UpColor
+                    oGridListmark.ForeColorMatrix(1, 2) = m_UpColor
                     PictureBoxFGScore.Refresh()
                     ' This restarts the green/red alternation in oGridListmark_CustomDraw.
                     checkCount = 0
@@ -166,7 +166,7 @@ Public Class ucFScoreGScoreAnalysis
                 m_DownColor = value
                 If bLoaded Then
                     SetFontColor()
-                    oGridListmark.ForeColorMatrix(1, 3) = m_DownColor
+                    oGridListmark.ForeColorMatrix(1, 4) = m_DownColor
                     PictureBoxFGScore.Refresh()
                     ' This restarts the green/red alternation in oGridListmark_CustomDraw.
                     checkCount = 0
@@ -535,10 +535,11 @@ Public Class ucFScoreGScoreAnalysis
                 oGridList.BackColorMatrix(obj, 2) = oBgColor
             Next
             oGridListmark.BackColor = oBgColor
-            oGridListmark.BackColorMatrix(0, 0) = oBgColor
-            oGridListmark.BackColorMatrix(0, 1) = oBgColor
-            oGridListmark.BackColorMatrix(0, 2) = oBgColor
-            oGridListmark.BackColorMatrix(0, 3) = oBgColor
+            oGridListmark.BackColorMatrix(1, 0) = oBgColor
+            oGridListmark.BackColorMatrix(1, 1) = oBgColor
+            oGridListmark.BackColorMatrix(1, 2) = oBgColor
+            oGridListmark.BackColorMatrix(1, 3) = oBgColor
+            oGridListmark.BackColorMatrix(1, 4) = oBgColor
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub SetBgColor", ex.Message)
         End Try
@@ -688,12 +689,15 @@ Public Class ucFScoreGScoreAnalysis
         Dim mySize As SizeF
         Dim i As Byte
         Try
+            gDC = PictureBoxFGScore.CreateGraphics()
+            Using gDC
             For i = 0 To arrColumnName.Length - 1
 
                 mySize = gDC.MeasureString(arrTextColumn(i), ft)
                 arrMinWidthColumn(i) = Math.Round(mySize.Width)
 
             Next
+            End Using
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub SetMinColumnWidth ", ex.Message)
         End Try
@@ -962,11 +966,8 @@ Public Class ucFScoreGScoreAnalysis
 
     Private Sub oGridList_CustomDraw(ByVal Row As Integer, ByVal Col As Integer, ByVal Rect As System.Drawing.Rectangle, ByRef G As System.Drawing.Graphics) Handles oGridList.CustomDraw
         Try
-            Dim reddash As New Pen(DownColor, 2)
-            Dim greenDash As New Pen(UpColor, 2)
-
-            Dim redDash2 As SolidBrush = New SolidBrush(DownColor)
-            Dim greenDash2 As SolidBrush = New SolidBrush(UpColor)
+            Using reddash As New Pen(DownColor, 2), greenDash As New Pen(UpColor, 2), _
+                  redDash2 As SolidBrush = New SolidBrush(DownColor), greenDash2 As SolidBrush = New SolidBrush(UpColor)
 
             G.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
             G.TextRenderingHint = Drawing.Text.TextRenderingHint.ClearTypeGridFit
@@ -992,6 +993,7 @@ Public Class ucFScoreGScoreAnalysis
                 Exit Sub
             End If
 
+            End Using
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub oGridList_CustomDraw ", ex.Message)
         End Try
@@ -1299,8 +1301,7 @@ Public Class ucFScoreGScoreAnalysis
 
     Private Sub oGridListmark_CustomDraw(ByVal Row As Integer, ByVal Col As Integer, ByVal Rect As System.Drawing.Rectangle, ByRef G As System.Drawing.Graphics) Handles oGridListmark.CustomDraw
         Try
-            Dim redDash2 As SolidBrush = New SolidBrush(DownColor)
-            Dim greenDash2 As SolidBrush = New SolidBrush(UpColor)
+            Using redDash2 As SolidBrush = New SolidBrush(DownColor), greenDash2 As SolidBrush = New SolidBrush(UpColor)
 
             G.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
             G.TextRenderingHint = Drawing.Text.TextRenderingHint.ClearTypeGridFit
@@ -1321,6 +1322,7 @@ Public Class ucFScoreGScoreAnalysis
                 Exit Sub
             End If
 
+            End Using
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub oGridListmark_CustomDraw", ex.Message)
         End Try
