@@ -150,7 +150,7 @@ Public Class ucFundamantalRanking
                         For j As Integer = 0 To UBound(arrTmp1)
                             arrTmp2 = arrTmp1(j).Split(",")
                             ' A name already in dictGroup is listed only once, with its first id.
-                            If Not dictGroup.ContainsKey(arrTmp2(1)) Then
+                            If Not dictGroup.ContainsKey(arrTmp2(1).Trim) Then
                                 dictGroup.Add(arrTmp2(1).Trim, arrTmp2(0))
                                 cmdSelectGroupType.Items.Add("     " + arrTmp2(1))
                             End If
@@ -1391,6 +1391,7 @@ Public Class ucFundamantalRanking
 
     End Sub
     Sub GetDC()
+        If gDC IsNot Nothing Then gDC.Dispose()
         gDC = Graphics.FromHwnd(PictureBox1.Handle)
     End Sub
     ''' <summary>
@@ -1411,6 +1412,8 @@ Public Class ucFundamantalRanking
             Next
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString(), ex)
+        Finally
+            strColFont.Dispose()
         End Try
 
 
@@ -1500,7 +1503,10 @@ Public Class ucFundamantalRanking
             RowRanking = dataListSymbol.Count
             ' With no entries only the hatched background is drawn. This exit also stops the
             ' row-height division below from dividing by zero.
-            If RowRanking = 0 Then Exit Sub
+            If RowRanking = 0 Then
+                DisposeAll(lines, lines2, fsTitleColor, rectanglePen, fsColor, fsTextMipital, RectangleHatchStyle)
+                Exit Sub
+            End If
 
             ' draw Symbol
             Dim highBar As Integer = (PictureBoxRanking.Height - 5) / RowRanking
@@ -1589,6 +1595,7 @@ Public Class ucFundamantalRanking
                     g.DrawString(CStr(vRow), CType(fontsizeSymbol, Font), System.Drawing.Brushes.White, PictureBoxRanking.Width / 2 - (SizeNumTable.Width / 2), highBar * vRow - (highBar / 2) - (SizeNumTable.Height / 2) + Numstring.Height + numStringRanking.Height)
                 End If
             Next
+            DisposeAll(lines, lines2, fsTitleColor, rectanglePen, fsColor, fsTextMipital, RectangleHatchStyle, CType(fontsizeSymbol, Font), CType(fontsizeFundamental, Font), CType(fontsizeSymbolFullName, Font), CType(fontsizeRanking, Font))
 
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString(), ex)
@@ -1598,6 +1605,11 @@ Public Class ucFundamantalRanking
             Me.HeightPictureBoxRanking = PictureBoxRanking.Height
             RaiseEvent ItemChange()   ' save layout  trigger to frmmain
         End Try
+    End Sub
+    Private Sub DisposeAll(ByVal ParamArray items() As IDisposable)
+        For Each item As IDisposable In items
+            If item IsNot Nothing Then item.Dispose()
+        Next
     End Sub
     Private Sub PictureBoxRanking_MouseDown(sender As System.Object, e As System.Windows.Forms.MouseEventArgs) Handles PictureBoxRanking.MouseDown
         Try
@@ -1632,7 +1644,9 @@ Public Class ucFundamantalRanking
                 If textSize.Height < heightPic / 2 Then
                     Exit For
                 End If
-                oFont = New Font(oFont.FontFamily, oFont.Size - 1, oFont.Style)
+                Dim smallerFont As New Font(oFont.FontFamily, oFont.Size - 1, oFont.Style)
+                oFont.Dispose()
+                oFont = smallerFont
             Next
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub calFontSize ", ex.Message)
@@ -1702,7 +1716,7 @@ Public Class ucFundamantalRanking
         Dim ms As New MemoryStream()
         Try
             'get Location & Cut Full Size this U.C.
-            Dim edLocation As Point = Me.PointToScreen(Me.Location)
+            Dim edLocation As Point = Me.PointToScreen(Point.Empty)
 
             Dim gp As Graphics = Graphics.FromImage(bm)
 
@@ -1710,6 +1724,7 @@ Public Class ucFundamantalRanking
             gp.InterpolationMode = InterpolationMode.Default
             gp.SmoothingMode = SmoothingMode.Default
             gp.TextRenderingHint = TextRenderingHint.SystemDefault
+            gp.Dispose()
             bm.Save(ms, System.Drawing.Imaging.ImageFormat.Png)
             strImgBuffer = Convert.ToBase64String(ms.ToArray())
         Catch ex As System.Exception
