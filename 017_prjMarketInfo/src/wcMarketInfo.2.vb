@@ -52,12 +52,11 @@ Partial Public Class wcMarketInfo
                     .SET50NoChg = ChkVal(oMsg.GetValue(Message.SET_IS.NoChange))
                     .SET50Down = ChkVal(oMsg.GetValue(Message.SET_IS.Down))
 
-                    ' CDbl is applied before ChkVal, so a value CDbl cannot convert throws here
-                    ' and ends the update in the Catch, after the fields above already hold their
-                    ' new values.
-                    .SET50VolUp = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolUp)) / 1000))
-                    .SET50VolNoChg = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolNoChange)) / 1000))
-                    .SET50VolDown = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolDown)) / 1000))
+                    ' ChkVal reads the raw value before it is scaled to thousands, so these
+                    ' fields are checked in the same way as the fields above.
+                    .SET50VolUp = ChkVal(oMsg.GetValue(Message.SET_IS.VolUp)) / 1000
+                    .SET50VolNoChg = ChkVal(oMsg.GetValue(Message.SET_IS.VolNoChange)) / 1000
+                    .SET50VolDown = ChkVal(oMsg.GetValue(Message.SET_IS.VolDown)) / 1000
 
                     ' Previous close is derived from the current level and its change: a level of
                     ' 1000.50 with a change of 5.25 gives 995.25.
@@ -149,9 +148,9 @@ Partial Public Class wcMarketInfo
                     .SET100NoChg = ChkVal(oMsg.GetValue(Message.SET_IS.NoChange))
                     .SET100Down = ChkVal(oMsg.GetValue(Message.SET_IS.Down))
 
-                    .SET100VolUp = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolUp)) / 1000))
-                    .SET100VolNoChg = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolNoChange)) / 1000))
-                    .SET100VolDown = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolDown)) / 1000))
+                    .SET100VolUp = ChkVal(oMsg.GetValue(Message.SET_IS.VolUp)) / 1000
+                    .SET100VolNoChg = ChkVal(oMsg.GetValue(Message.SET_IS.VolNoChange)) / 1000
+                    .SET100VolDown = ChkVal(oMsg.GetValue(Message.SET_IS.VolDown)) / 1000
 
                     .SET100Prev = .SET100Index - .SET100Chg
 
@@ -222,9 +221,9 @@ Partial Public Class wcMarketInfo
                     .SETHDNoChg = ChkVal(oMsg.GetValue(Message.SET_IS.NoChange))
                     .SETHDDown = ChkVal(oMsg.GetValue(Message.SET_IS.Down))
 
-                    .SETHDVolUp = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolUp)) / 1000))
-                    .SETHDVolNoChg = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolNoChange)) / 1000))
-                    .SETHDVolDown = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolDown)) / 1000))
+                    .SETHDVolUp = ChkVal(oMsg.GetValue(Message.SET_IS.VolUp)) / 1000
+                    .SETHDVolNoChg = ChkVal(oMsg.GetValue(Message.SET_IS.VolNoChange)) / 1000
+                    .SETHDVolDown = ChkVal(oMsg.GetValue(Message.SET_IS.VolDown)) / 1000
 
                     .SETHDPrev = .SETHDIndex - .SETHDChg
 
@@ -295,9 +294,9 @@ Partial Public Class wcMarketInfo
                     .SETTHSIUp = ChkVal(oMsg.GetValue(Message.SET_IS.Up))
                     .SETTHSINoChg = ChkVal(oMsg.GetValue(Message.SET_IS.NoChange))
                     .SETTHSIDown = ChkVal(oMsg.GetValue(Message.SET_IS.Down))
-                    .SETTHSIVolUp = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolUp)) / 1000))
-                    .SETTHSIVolNoChg = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolNoChange)) / 1000))
-                    .SETTHSIVolDown = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolDown)) / 1000))
+                    .SETTHSIVolUp = ChkVal(oMsg.GetValue(Message.SET_IS.VolUp)) / 1000
+                    .SETTHSIVolNoChg = ChkVal(oMsg.GetValue(Message.SET_IS.VolNoChange)) / 1000
+                    .SETTHSIVolDown = ChkVal(oMsg.GetValue(Message.SET_IS.VolDown)) / 1000
                     .SETTHSIPrev = .SETTHSIIndex - .SETTHSIChg
 
                     temp = Split(Text, ",")
@@ -363,9 +362,9 @@ Partial Public Class wcMarketInfo
                     .SETCLMVUp = ChkVal(oMsg.GetValue(Message.SET_IS.Up))
                     .SETCLMVNoChg = ChkVal(oMsg.GetValue(Message.SET_IS.NoChange))
                     .SETCLMVDown = ChkVal(oMsg.GetValue(Message.SET_IS.Down))
-                    .SETCLMVVolUp = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolUp)) / 1000))
-                    .SETCLMVVolNoChg = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolNoChange)) / 1000))
-                    .SETCLMVVolDown = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolDown)) / 1000))
+                    .SETCLMVVolUp = ChkVal(oMsg.GetValue(Message.SET_IS.VolUp)) / 1000
+                    .SETCLMVVolNoChg = ChkVal(oMsg.GetValue(Message.SET_IS.VolNoChange)) / 1000
+                    .SETCLMVVolDown = ChkVal(oMsg.GetValue(Message.SET_IS.VolDown)) / 1000
                     .SETCLMVPrev = .SETCLMVIndex - .SETCLMVChg
 
                     temp = Split(Text, ",")
@@ -432,9 +431,9 @@ Partial Public Class wcMarketInfo
                     .sSETNoChg = ChkVal(oMsg.GetValue(Message.SET_IS.NoChange))
                     .sSETDown = ChkVal(oMsg.GetValue(Message.SET_IS.Down))
 
-                    .sSETVolUp = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolUp)) / 1000))
-                    .sSETVolNoChg = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolNoChange)) / 1000))
-                    .sSETVolDown = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolDown)) / 1000))
+                    .sSETVolUp = ChkVal(oMsg.GetValue(Message.SET_IS.VolUp)) / 1000
+                    .sSETVolNoChg = ChkVal(oMsg.GetValue(Message.SET_IS.VolNoChange)) / 1000
+                    .sSETVolDown = ChkVal(oMsg.GetValue(Message.SET_IS.VolDown)) / 1000
 
                     .sSETPrev = .sSETIndex - .sSETChg
 
@@ -505,9 +504,9 @@ Partial Public Class wcMarketInfo
                     .SETWBNoChg = ChkVal(oMsg.GetValue(Message.SET_IS.NoChange))
                     .SETWBDown = ChkVal(oMsg.GetValue(Message.SET_IS.Down))
 
-                    .SETWBVolUp = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolUp)) / 1000))
-                    .SETWBVolNoChg = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolNoChange)) / 1000))
-                    .SETWBVolDown = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolDown)) / 1000))
+                    .SETWBVolUp = ChkVal(oMsg.GetValue(Message.SET_IS.VolUp)) / 1000
+                    .SETWBVolNoChg = ChkVal(oMsg.GetValue(Message.SET_IS.VolNoChange)) / 1000
+                    .SETWBVolDown = ChkVal(oMsg.GetValue(Message.SET_IS.VolDown)) / 1000
 
                     .SETWBPrev = .SETWBIndex - .SETWBChg
 
@@ -579,9 +578,9 @@ Partial Public Class wcMarketInfo
                     .SET50FFNoChg = ChkVal(oMsg.GetValue(Message.SET_IS.NoChange))
                     .SET50FFDown = ChkVal(oMsg.GetValue(Message.SET_IS.Down))
 
-                    .SET50FFVolUp = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolUp)) / 1000))
-                    .SET50FFVolNoChg = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolNoChange)) / 1000))
-                    .SET50FFVolDown = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolDown)) / 1000))
+                    .SET50FFVolUp = ChkVal(oMsg.GetValue(Message.SET_IS.VolUp)) / 1000
+                    .SET50FFVolNoChg = ChkVal(oMsg.GetValue(Message.SET_IS.VolNoChange)) / 1000
+                    .SET50FFVolDown = ChkVal(oMsg.GetValue(Message.SET_IS.VolDown)) / 1000
 
                     .SET50FFPrev = .SET50FFIndex - .SET50FFChg
 
@@ -653,9 +652,9 @@ Partial Public Class wcMarketInfo
                     .SET100FFNoChg = ChkVal(oMsg.GetValue(Message.SET_IS.NoChange))
                     .SET100FFDown = ChkVal(oMsg.GetValue(Message.SET_IS.Down))
 
-                    .SET100FFVolUp = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolUp)) / 1000))
-                    .SET100FFVolNoChg = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolNoChange)) / 1000))
-                    .SET100FFVolDown = ChkVal(CStr(CDbl(oMsg.GetValue(Message.SET_IS.VolDown)) / 1000))
+                    .SET100FFVolUp = ChkVal(oMsg.GetValue(Message.SET_IS.VolUp)) / 1000
+                    .SET100FFVolNoChg = ChkVal(oMsg.GetValue(Message.SET_IS.VolNoChange)) / 1000
+                    .SET100FFVolDown = ChkVal(oMsg.GetValue(Message.SET_IS.VolDown)) / 1000
 
                     .SET100FFPrev = .SET100FFIndex - .SET100FFChg
 
