@@ -12,10 +12,10 @@ Partial Public Class wcMarketInfo
         Try
             Try
                 ' Reading Result on a failed or cancelled asynchronous call throws. In that case
-                ' the reply is treated as empty, and only the Finally steps run.
+                ' the error is passed to the outer handler for logging, and only the Finally steps run.
                 strResult = e.Result
             Catch ex As Exception
-                strResult = ""
+                Throw
             End Try
             ' Any reply containing "exception" as written, or "error" in any case, is dropped
             ' whole, leaving every field unchanged. A legitimate field containing either word
@@ -66,16 +66,16 @@ Partial Public Class wcMarketInfo
                         .SETUp = CDbl(ChkVal(ssplit(9)))
                         .SETDown = CDbl(ChkVal(ssplit(10)))
                         .SETNoChg = CDbl(ChkVal(ssplit(11)))
-                        ' Each share is assigned only when its own count is non-zero. A count that
-                        ' drops to zero leaves the old percentage in place instead of 0. Example:
+                        ' Each share is assigned whenever the total is non-zero, so a count that
+                        ' drops to zero gives a percentage of 0. Example:
                         ' up 200, down 150, unchanged 50 gives 50, 37.5 and 12.5.
-                        If .SETUp <> 0 AndAlso .SETUp + .SETDown + .SETNoChg <> 0 Then
+                        If .SETUp + .SETDown + .SETNoChg <> 0 Then
                             .SETPUp = CDbl(ChkVal(CStr(.SETUp * 100 / (.SETUp + .SETDown + .SETNoChg))))
                         End If
-                        If .SETNoChg <> 0 AndAlso .SETUp + .SETDown + .SETNoChg <> 0 Then
+                        If .SETUp + .SETDown + .SETNoChg <> 0 Then
                             .SETPNoChg = CDbl(ChkVal(CStr(.SETNoChg * 100 / (.SETUp + .SETDown + .SETNoChg))))
                         End If
-                        If .SETDown <> 0 AndAlso .SETUp + .SETDown + .SETNoChg <> 0 Then
+                        If .SETUp + .SETDown + .SETNoChg <> 0 Then
                             .SETPDown = CDbl(ChkVal(CStr(.SETDown * 100 / (.SETUp + .SETDown + .SETNoChg))))
                         End If
                         .SETVolUp = CDbl(ChkVal(CStr(CDbl(ssplit(6)) / 1000)))
@@ -93,13 +93,13 @@ Partial Public Class wcMarketInfo
                         .MAIUp = CDbl(ChkVal(ssplit(32)))
                         .MAINoChg = CDbl(ChkVal(ssplit(34)))
                         .MAIDown = CDbl(ChkVal(ssplit(33)))
-                        If .MAIUp <> 0 AndAlso .MAIUp + .MAINoChg + .MAIDown <> 0 Then
+                        If .MAIUp + .MAINoChg + .MAIDown <> 0 Then
                             .MAIPUp = CDbl(ChkVal(CStr(.MAIUp * 100 / (.MAIUp + .MAINoChg + .MAIDown))))
                         End If
-                        If .MAINoChg <> 0 AndAlso .MAIUp + .MAINoChg + .MAIDown <> 0 Then
+                        If .MAIUp + .MAINoChg + .MAIDown <> 0 Then
                             .MAIPNoChg = CDbl(ChkVal(CStr(.MAINoChg * 100 / (.MAIUp + .MAINoChg + .MAIDown))))
                         End If
-                        If .MAIDown <> 0 AndAlso .MAIUp + .MAINoChg + .MAIDown <> 0 Then
+                        If .MAIUp + .MAINoChg + .MAIDown <> 0 Then
                             .MAIPDown = CDbl(ChkVal(CStr(.MAIDown * 100 / (.MAIUp + .MAINoChg + .MAIDown))))
                         End If
                         .MAIVolUp = CDbl(ChkVal(CStr(CDbl(ssplit(29)) / 1000)))
@@ -153,13 +153,13 @@ Partial Public Class wcMarketInfo
                             .SET50VolUp = CDbl(ChkVal(ssplit(63))) / 1000
                             .SET50VolNoChg = CDbl(ChkVal(ssplit(64))) / 1000
                             .SET50VolDown = CDbl(ChkVal(ssplit(65))) / 1000
-                            If .SET50Up <> 0 AndAlso .SET50Up + .SET50Down + .SET50NoChg <> 0 Then
+                            If .SET50Up + .SET50Down + .SET50NoChg <> 0 Then
                                 .SET50PUp = CDbl(ChkVal(CStr(.SET50Up * 100 / (.SET50Up + .SET50Down + .SET50NoChg))))
                             End If
-                            If .SET50NoChg <> 0 AndAlso .SET50Up + .SET50Down + .SET50NoChg <> 0 Then
+                            If .SET50Up + .SET50Down + .SET50NoChg <> 0 Then
                                 .SET50PNoChg = CDbl(ChkVal(CStr(.SET50NoChg * 100 / (.SET50Up + .SET50Down + .SET50NoChg))))
                             End If
-                            If .SET50Down <> 0 AndAlso .SET50Up + .SET50Down + .SET50NoChg <> 0 Then
+                            If .SET50Up + .SET50Down + .SET50NoChg <> 0 Then
                                 .SET50PDown = CDbl(ChkVal(CStr(.SET50Down * 100 / (.SET50Up + .SET50Down + .SET50NoChg))))
                             End If
 
@@ -169,13 +169,13 @@ Partial Public Class wcMarketInfo
                             .SET100VolUp = CDbl(ChkVal(ssplit(69))) / 1000
                             .SET100VolNoChg = CDbl(ChkVal(ssplit(70))) / 1000
                             .SET100VolDown = CDbl(ChkVal(ssplit(71))) / 1000
-                            If .SET100Up <> 0 AndAlso .SET100Up + .SET100Down + .SET100NoChg <> 0 Then
+                            If .SET100Up + .SET100Down + .SET100NoChg <> 0 Then
                                 .SET100PUp = CDbl(ChkVal(CStr(.SET100Up * 100 / (.SET100Up + .SET100Down + .SET100NoChg))))
                             End If
-                            If .SET100NoChg <> 0 AndAlso .SET100Up + .SET100Down + .SET100NoChg <> 0 Then
+                            If .SET100Up + .SET100Down + .SET100NoChg <> 0 Then
                                 .SET100PNoChg = CDbl(ChkVal(CStr(.SET100NoChg * 100 / (.SET100Up + .SET100Down + .SET100NoChg))))
                             End If
-                            If .SET100Down <> 0 AndAlso .SET100Up + .SET100Down + .SET100NoChg <> 0 Then
+                            If .SET100Up + .SET100Down + .SET100NoChg <> 0 Then
                                 .SET100PDown = CDbl(ChkVal(CStr(.SET100Down * 100 / (.SET100Up + .SET100Down + .SET100NoChg))))
                             End If
 
@@ -201,13 +201,13 @@ Partial Public Class wcMarketInfo
                             .SETHDVolUp = CDbl(ChkVal(ssplit(87))) / 1000
                             .SETHDVolNoChg = CDbl(ChkVal(ssplit(88))) / 1000
                             .SETHDVolDown = CDbl(ChkVal(ssplit(89))) / 1000
-                            If .SETHDUp <> 0 AndAlso .SETHDUp + .SETHDDown + .SETHDNoChg <> 0 Then
+                            If .SETHDUp + .SETHDDown + .SETHDNoChg <> 0 Then
                                 .SETHDPUp = CDbl(ChkVal(CStr(.SETHDUp * 100 / (.SETHDUp + .SETHDDown + .SETHDNoChg))))
                             End If
-                            If .SETHDNoChg <> 0 AndAlso .SETHDUp + .SETHDDown + .SETHDNoChg <> 0 Then
+                            If .SETHDUp + .SETHDDown + .SETHDNoChg <> 0 Then
                                 .SETHDPNoChg = CDbl(ChkVal(CStr(.SETHDNoChg * 100 / (.SETHDUp + .SETHDDown + .SETHDNoChg))))
                             End If
-                            If .SETHDDown <> 0 AndAlso .SETHDUp + .SETHDDown + .SETHDNoChg <> 0 Then
+                            If .SETHDUp + .SETHDDown + .SETHDNoChg <> 0 Then
                                 .SETHDPDown = CDbl(ChkVal(CStr(.SETHDDown * 100 / (.SETHDUp + .SETHDDown + .SETHDNoChg))))
                             End If
 
@@ -229,13 +229,13 @@ Partial Public Class wcMarketInfo
                             .sSETVolUp = CDbl(ChkVal(ssplit(105))) / 1000
                             .sSETVolNoChg = CDbl(ChkVal(ssplit(106))) / 1000
                             .sSETVolDown = CDbl(ChkVal(ssplit(107))) / 1000
-                            If .sSETUp <> 0 AndAlso .sSETUp + .sSETDown + .sSETNoChg <> 0 Then
+                            If .sSETUp + .sSETDown + .sSETNoChg <> 0 Then
                                 .sSETPUp = CDbl(ChkVal(CStr(.sSETUp * 100 / (.sSETUp + .sSETDown + .sSETNoChg))))
                             End If
-                            If .sSETNoChg <> 0 AndAlso .sSETUp + .sSETDown + .sSETNoChg <> 0 Then
+                            If .sSETUp + .sSETDown + .sSETNoChg <> 0 Then
                                 .sSETPNoChg = CDbl(ChkVal(CStr(.sSETNoChg * 100 / (.sSETUp + .sSETDown + .sSETNoChg))))
                             End If
-                            If .sSETDown <> 0 AndAlso .sSETUp + .sSETDown + .sSETNoChg <> 0 Then
+                            If .sSETUp + .sSETDown + .sSETNoChg <> 0 Then
                                 .sSETPDown = CDbl(ChkVal(CStr(.sSETDown * 100 / (.sSETUp + .sSETDown + .sSETNoChg))))
                             End If
                         Catch ex As Exception
@@ -260,13 +260,13 @@ Partial Public Class wcMarketInfo
                             .SETCLMVVolUp = CDbl(ChkVal(ssplit(123))) / 1000
                             .SETCLMVVolNoChg = CDbl(ChkVal(ssplit(124))) / 1000
                             .SETCLMVVolDown = CDbl(ChkVal(ssplit(125))) / 1000
-                            If .SETCLMVUp <> 0 AndAlso .SETCLMVUp + .SETCLMVDown + .SETCLMVNoChg <> 0 Then
+                            If .SETCLMVUp + .SETCLMVDown + .SETCLMVNoChg <> 0 Then
                                 .SETCLMVPUp = CDbl(ChkVal(CStr(.SETCLMVUp * 100 / (.SETCLMVUp + .SETCLMVDown + .SETCLMVNoChg))))
                             End If
-                            If .SETCLMVNoChg <> 0 AndAlso .SETCLMVUp + .SETCLMVDown + .SETCLMVNoChg <> 0 Then
+                            If .SETCLMVUp + .SETCLMVDown + .SETCLMVNoChg <> 0 Then
                                 .SETCLMVPNoChg = CDbl(ChkVal(CStr(.SETCLMVNoChg * 100 / (.SETCLMVUp + .SETCLMVDown + .SETCLMVNoChg))))
                             End If
-                            If .SETCLMVDown <> 0 AndAlso .SETCLMVUp + .SETCLMVDown + .SETCLMVNoChg <> 0 Then
+                            If .SETCLMVUp + .SETCLMVDown + .SETCLMVNoChg <> 0 Then
                                 .SETCLMVPDown = CDbl(ChkVal(CStr(.SETCLMVDown * 100 / (.SETCLMVUp + .SETCLMVDown + .SETCLMVNoChg))))
                             End If
 
@@ -288,13 +288,13 @@ Partial Public Class wcMarketInfo
                             .SETTHSIVolUp = CDbl(ChkVal(ssplit(141))) / 1000
                             .SETTHSIVolNoChg = CDbl(ChkVal(ssplit(142))) / 1000
                             .SETTHSIVolDown = CDbl(ChkVal(ssplit(143))) / 1000
-                            If .SETTHSIUp <> 0 AndAlso .SETTHSIUp + .SETTHSIDown + .SETTHSINoChg <> 0 Then
+                            If .SETTHSIUp + .SETTHSIDown + .SETTHSINoChg <> 0 Then
                                 .SETTHSIPUp = CDbl(ChkVal(CStr(.SETTHSIUp * 100 / (.SETTHSIUp + .SETTHSIDown + .SETTHSINoChg))))
                             End If
-                            If .SETTHSINoChg <> 0 AndAlso .SETTHSIUp + .SETTHSIDown + .SETTHSINoChg <> 0 Then
+                            If .SETTHSIUp + .SETTHSIDown + .SETTHSINoChg <> 0 Then
                                 .SETTHSIPNoChg = CDbl(ChkVal(CStr(.SETTHSINoChg * 100 / (.SETTHSIUp + .SETTHSIDown + .SETTHSINoChg))))
                             End If
-                            If .SETTHSIDown <> 0 AndAlso .SETTHSIUp + .SETTHSIDown + .SETTHSINoChg <> 0 Then
+                            If .SETTHSIUp + .SETTHSIDown + .SETTHSINoChg <> 0 Then
                                 .SETTHSIPDown = CDbl(ChkVal(CStr(.SETTHSIDown * 100 / (.SETTHSIUp + .SETTHSIDown + .SETTHSINoChg))))
                             End If
 
@@ -324,13 +324,13 @@ Partial Public Class wcMarketInfo
                                 .SETWBVolUp = CDbl(ChkVal(ssplit(159))) / 1000
                                 .SETWBVolNoChg = CDbl(ChkVal(ssplit(160))) / 1000
                                 .SETWBVolDown = CDbl(ChkVal(ssplit(161))) / 1000
-                                If .SETWBUp <> 0 AndAlso .SETWBUp + .SETWBDown + .SETWBNoChg <> 0 Then
+                                If .SETWBUp + .SETWBDown + .SETWBNoChg <> 0 Then
                                     .SETWBPUp = CDbl(ChkVal(CStr(.SETWBUp * 100 / (.SETWBUp + .SETWBDown + .SETWBNoChg))))
                                 End If
-                                If .SETWBNoChg <> 0 AndAlso .SETWBUp + .SETWBDown + .SETWBNoChg <> 0 Then
+                                If .SETWBUp + .SETWBDown + .SETWBNoChg <> 0 Then
                                     .SETWBPNoChg = CDbl(ChkVal(CStr(.SETWBNoChg * 100 / (.SETWBUp + .SETWBDown + .SETWBNoChg))))
                                 End If
-                                If .SETWBDown <> 0 AndAlso .SETWBUp + .SETWBDown + .SETWBNoChg <> 0 Then
+                                If .SETWBUp + .SETWBDown + .SETWBNoChg <> 0 Then
                                     .SETWBPDown = CDbl(ChkVal(CStr(.SETWBDown * 100 / (.SETWBUp + .SETWBDown + .SETWBNoChg))))
                                 End If
                             End If
@@ -361,13 +361,13 @@ Partial Public Class wcMarketInfo
                                 .SET50FFVolUp = CDbl(ChkVal(ssplit(177))) / 1000
                                 .SET50FFVolNoChg = CDbl(ChkVal(ssplit(178))) / 1000
                                 .SET50FFVolDown = CDbl(ChkVal(ssplit(179))) / 1000
-                                If .SET50FFUp <> 0 AndAlso .SET50FFUp + .SET50FFDown + .SET50FFNoChg <> 0 Then
+                                If .SET50FFUp + .SET50FFDown + .SET50FFNoChg <> 0 Then
                                     .SET50FFPUp = CDbl(ChkVal(CStr(.SET50FFUp * 100 / (.SET50FFUp + .SET50FFDown + .SET50FFNoChg))))
                                 End If
-                                If .SET50FFNoChg <> 0 AndAlso .SET50FFUp + .SET50FFDown + .SET50FFNoChg <> 0 Then
+                                If .SET50FFUp + .SET50FFDown + .SET50FFNoChg <> 0 Then
                                     .SET50FFPNoChg = CDbl(ChkVal(CStr(.SET50FFNoChg * 100 / (.SET50FFUp + .SET50FFDown + .SET50FFNoChg))))
                                 End If
-                                If .SET50FFDown <> 0 AndAlso .SET50FFUp + .SET50FFDown + .SET50FFNoChg <> 0 Then
+                                If .SET50FFUp + .SET50FFDown + .SET50FFNoChg <> 0 Then
                                     .SET50FFPDown = CDbl(ChkVal(CStr(.SET50FFDown * 100 / (.SET50FFUp + .SET50FFDown + .SET50FFNoChg))))
                                 End If
                             End If
@@ -398,13 +398,13 @@ Partial Public Class wcMarketInfo
                                 .SET100FFVolUp = CDbl(ChkVal(ssplit(195))) / 1000
                                 .SET100FFVolNoChg = CDbl(ChkVal(ssplit(196))) / 1000
                                 .SET100FFVolDown = CDbl(ChkVal(ssplit(197))) / 1000
-                                If .SET100FFUp <> 0 AndAlso .SET100FFUp + .SET100FFDown + .SET100FFNoChg <> 0 Then
+                                If .SET100FFUp + .SET100FFDown + .SET100FFNoChg <> 0 Then
                                     .SET100FFPUp = CDbl(ChkVal(CStr(.SET100FFUp * 100 / (.SET100FFUp + .SET100FFDown + .SET100FFNoChg))))
                                 End If
-                                If .SET100FFNoChg <> 0 AndAlso .SET100FFUp + .SET100FFDown + .SET100FFNoChg <> 0 Then
+                                If .SET100FFUp + .SET100FFDown + .SET100FFNoChg <> 0 Then
                                     .SET100FFPNoChg = CDbl(ChkVal(CStr(.SET100FFNoChg * 100 / (.SET100FFUp + .SET100FFDown + .SET100FFNoChg))))
                                 End If
-                                If .SET100FFDown <> 0 AndAlso .SET100FFUp + .SET100FFDown + .SET100FFNoChg <> 0 Then
+                                If .SET100FFUp + .SET100FFDown + .SET100FFNoChg <> 0 Then
                                     .SET100FFPDown = CDbl(ChkVal(CStr(.SET100FFDown * 100 / (.SET100FFUp + .SET100FFDown + .SET100FFNoChg))))
                                 End If
                             End If
