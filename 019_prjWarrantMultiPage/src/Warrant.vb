@@ -722,9 +722,9 @@ Public Class Warrant
             If GearingRatio <> "" Then GearingRatio = CDbl(GearingRatio).ToString("0.00")
             If Delta <> "" Then Delta = CDbl(Delta).ToString("0.0000")
             If DeltaElasticity <> "" Then DeltaElasticity = CDbl(DeltaElasticity).ToString("0.0000")
-            ' Turnover must be numeric here. A zero becomes blank so RefreshVolume leaves the
+            ' Turnover must be numeric or blank here. A zero becomes blank so RefreshVolume leaves the
             ' volume row unchanged.
-            If CDbl(Turnover) = 0 Then
+            If Turnover <> "" AndAlso CDbl(Turnover) = 0 Then
                 Turnover = ""
             End If
             ' Warrant price per underlying share, left at 0 when either input is zero, e.g. price
