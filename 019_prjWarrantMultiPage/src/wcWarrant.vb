@@ -14,6 +14,8 @@ Public Class wcWarrant
     ''' again in Finally.
     ''' </summary>
     Public FlagGetWs As Boolean = True
+    ''' <summary>The page asked for by SetPageIndex while a request was outstanding, or -1.</summary>
+    Dim PendingPage As Integer = -1
     Dim FlagKeyDown As Boolean
     Public CurrentDate As String
     Dim MinWidthColumn1 As Long
@@ -512,6 +514,7 @@ Public Class wcWarrant
                         oPages.ActivePage.Warrants(I).RiskFreeRate = ""
                         strSymbolList = strSymbolList & ";" & ";" & "|"
                         FlagRemove = True
+                        If arrRemoveSymbol <> "" AndAlso Not arrRemoveSymbol.EndsWith("|") Then arrRemoveSymbol = arrRemoveSymbol & "|"
                         arrRemoveSymbol = arrRemoveSymbol & oPages.ListOfWarrants.IndexOf(oPages.ActivePage) & ";" & I & "|"
                     Else
                         oPages.ActivePage.Warrants(I).Share = ""
@@ -648,6 +651,7 @@ Public Class wcWarrant
 
     Private Sub GetDC()
         Try
+            If gDC IsNot Nothing Then gDC.Dispose()
             gDC = Graphics.FromHwnd(PictureBox1.Handle)
         Catch ex As Exception
             mdlMain.DetectErrorMsg(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodInfo.GetCurrentMethod().ToString, ex)
@@ -1029,7 +1033,8 @@ Public Class wcWarrant
 
     ''' <summary>
     ''' Hides any open editor, then shows the new page. Warrants with feed updates waiting are
-    ''' recalculated; the others are redrawn from stored values.
+    ''' recalculated; the others are redrawn from stored values. While a request is outstanding the
+    ''' page is shown once its reply has been applied, as the reply goes to the active page.
     ''' </summary>
     Public Sub SetPageIndex(ByVal Page As Integer)
         Try
@@ -1045,6 +1050,10 @@ Public Class wcWarrant
                 End If
             End If
 
+            If FlagGetWs = False Then
+                PendingPage = Page
+                Exit Sub
+            End If
             ' Resets row 1 colour on the page being left before switching.
             For I As Integer = 2 To oPages.ActivePage.Warrants.Count + 1
                 gridlist.ForeColorMatrix(1, I) = m_NormalColor
@@ -1752,7 +1761,7 @@ Public Class wcWarrant
                                     TextBox_Dividend.Text = ""
                                 Else
                                     TextBox_Dividend.Text = Data
-                                    TextBox_Dividend.SelectionLength = Len(ComboBox_AutoComplete.Text)
+                                    TextBox_Dividend.SelectionLength = Len(TextBox_Dividend.Text)
                                 End If
 
                                 TextBox_Dividend.Left = Left
@@ -1768,7 +1777,7 @@ Public Class wcWarrant
                                     TextBox_RiskFreeRate.Text = ""
                                 Else
                                     TextBox_RiskFreeRate.Text = Data
-                                    TextBox_RiskFreeRate.SelectionLength = Len(ComboBox_AutoComplete.Text)
+                                    TextBox_RiskFreeRate.SelectionLength = Len(TextBox_RiskFreeRate.Text)
                                 End If
 
                                 TextBox_RiskFreeRate.Left = Left
@@ -2066,7 +2075,7 @@ Public Class wcWarrant
                         .ItemOne = arrDateTime(2) & "/" & arrDateTime(1) & "/" & arrDateTime(0)
                         .ExpirationDate = CheckDateTimeFormat(arrSymbol(1))
                     End If
-                    .StrK = CDbl(arrSymbol(2))
+                    If arrSymbol(2) <> "" Then .StrK = CDbl(arrSymbol(2))
                     If arrSymbol(2) <> "" Then .StrX = CSng(arrSymbol(2))
                     .ConversionRatio = arrSymbol(3)
                     .ExcercisePrice = .StrX
@@ -2151,6 +2160,7 @@ Public Class wcWarrant
             RaiseEvent ItemChanged(oPages.ListOfWarrants.IndexOf(oPages.ActivePage), oPages.ActiveWarrant.Column - 2, "Riskfreerate", oPages.ActiveWarrant.RiskFreeRate)
             RaiseEvent ItemChanged(oPages.ListOfWarrants.IndexOf(oPages.ActivePage), oPages.ActiveWarrant.Column - 2, "Tradingday", oPages.ActiveWarrant.Trading)
             RaiseEvent LoadComplete(oPages.ActiveWarrant.Share, "SET")
+            If PendingPage <> -1 Then SetPageIndex(PendingPage) : PendingPage = -1
         End Try
     End Sub
 
@@ -2309,7 +2319,7 @@ Public Class wcWarrant
                             .ItemOne = arrDateTime(2) & "/" & arrDateTime(1) & "/" & arrDateTime(0)
                             .ExpirationDate = CheckDateTimeFormat(arrSymbol(1))
                         End If
-                        .StrK = CDbl(arrSymbol(2))
+                        If arrSymbol(2) <> "" Then .StrK = CDbl(arrSymbol(2))
                         If arrSymbol(2) <> "" Then .StrX = CSng(arrSymbol(2))
                         .ConversionRatio = arrSymbol(3)
                         .ExcercisePrice = .StrX
@@ -2396,6 +2406,7 @@ Public Class wcWarrant
                     Next
                 End If
                 FlagRemove = False
+                arrRemoveSymbol = Nothing
             End If
 
         Catch ex As Exception
@@ -2403,6 +2414,7 @@ Public Class wcWarrant
         Finally
             FlagGetWs = True
             RaiseEvent LoadComplete("", "")
+            If PendingPage <> -1 Then SetPageIndex(PendingPage) : PendingPage = -1
         End Try
 
     End Sub
