@@ -668,6 +668,7 @@ Public Class wcFundamental
 
     Private Sub GetDC()
         Try
+            If gDC IsNot Nothing Then gDC.Dispose()
             gDC = System.Drawing.Graphics.FromHwnd(PictureBox1.Handle)
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub GetDC", ex.Message)

@@ -542,6 +542,7 @@ Partial Public Class wcMarketInfo
         Try
             ' The Graphics object is tied to PictureBox1's handle and is used later to measure
             ' text in SetMinColumnWidth.
+            If gDC IsNot Nothing Then gDC.Dispose()
             gDC = Graphics.FromHwnd(PictureBox1.Handle)
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.ToString, ex)

@@ -1732,6 +1732,7 @@ Public Class wcSectoralIndices
         ' Creates a Graphics for the picture box and hands it to every grid. Call it before
         ' measuring text or drawing a single cell outside Paint.
         Try
+            If gDC IsNot Nothing Then gDC.Dispose()
             gDC = Graphics.FromHwnd(PictureBox1.Handle)
             oGridlistSetIndex.gDC = gDC
             oGridlistSector.gDC = gDC
