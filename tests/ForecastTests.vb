@@ -107,6 +107,18 @@ Public Class ForecastTests
     End Sub
 
     <Fact>
+    Public Sub SymbolSetWhileOneLoadsIsLoadedWhenThatEnds()
+        Dim main As frmMain = Nothing
+        Dim widget As prjForecast.wcForecast = Me.LoadPtt(main)
+        Dim grid As clsGridList.clsGridList = Part(Of clsGridList.clsGridList)(widget, "oGridlist")
+
+        widget.SymbolList = "CPALL"
+        widget.SymbolList = "KBANK"
+        Assert.True(TestMarket.Pump(Function() grid.TextMatrix(5, 4) = "Kasikorn Securities" AndAlso widget.ComboBox.Enabled))
+        Assert.Equal({"Maybank Securities", "Bualuang Securities"}, {grid.TextMatrix(5, 2), grid.TextMatrix(5, 3)})
+    End Sub
+
+    <Fact>
     Public Sub UnknownSymbolIsRefusedAndAnErrorReplyIsLogged()
         Dim main As frmMain = Nothing
         Dim widget As prjForecast.wcForecast = Me.LoadPtt(main)

@@ -101,6 +101,10 @@ Public Class FundamentalStatusTests
         Assert.NotEqual(Color.DimGray, grid.BackColorMatrix(2, 2))
         ranking.Close()
         Assert.False(ranking.Visible)
+        ' Only the user's close hides it: the app's exit is not held up.
+        Dim closing As New FormClosingEventArgs(CloseReason.ApplicationExitCall, False)
+        GetType(Form).GetMethod("OnFormClosing", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(ranking, {closing})
+        Assert.False(closing.Cancel)
     End Sub
 
     <Fact>

@@ -49,6 +49,8 @@ Public Class NvdrRankingTests
         Dim widget As ucPercentNvdrTradeValueRanking = Me.NewPage(main)
         Dim grid As StockGridList = widget.oGridList
         widget.btnPrev.PerformClick()
+        ' A second click while that day loads is ignored.
+        widget.btnPrev.PerformClick()
         Me.WaitLoaded(main, widget)
         Assert.Equal("2024-03-14", widget.lbDate.Text)
         Assert.Equal({"KBANK", "AOT", "GULF", "SCB", "PTTEP", "ADVANC", "CPALL", "SCC", "BBL", "PTT"}, Column(grid, 2, 2))

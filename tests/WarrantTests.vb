@@ -177,6 +177,24 @@ Public Class WarrantTests
     End Sub
 
     <Fact>
+    Public Sub PageChosenWhileAWarrantLoadsShowsOnceItIsIn()
+        Dim main As frmMain = Nothing
+        Dim widget As prjWarrantMultiPage.wcWarrant = Me.LoadPage(main)
+        Dim grid As StockGridList = widget.gridlist
+        Dim pages As ComboBox = widget.Parent.Controls.OfType(Of ComboBox)().Single()
+
+        pages.SelectedIndex = 1
+        Me.Click(widget, 1, 2)
+        Enter(widget.Combobox, "KBANK-C1")
+        pages.SelectedIndex = 0
+        Assert.True(TestMarket.Pump(Function() widget.FlagGetWs))
+        Assert.Equal({"PTT-W1", "KBANK-C1", "CPALL-P1", "SET50-C1"}, Enumerable.Range(2, 4).Select(Function(c) grid.TextMatrix(1, c)).ToArray())
+        pages.SelectedIndex = 1
+        Assert.Equal("KBANK-C1", grid.TextMatrix(1, 2))
+        Assert.Empty(main.lstLog.Items.Cast(Of String)())
+    End Sub
+
+    <Fact>
     Public Sub LeAndIsLinesRecalculateAndFlash()
         Dim main As frmMain = Nothing
         Dim widget As prjWarrantMultiPage.wcWarrant = Me.LoadPage(main)
