@@ -10,13 +10,9 @@ Partial Public Class wcMarketInfo
         Dim ssplit() As String = Nothing
         Dim strResult As String = ""
         Try
-            Try
-                ' Reading Result on a failed or cancelled asynchronous call throws. In that case
-                ' the error is passed to the outer handler for logging, and only the Finally steps run.
-                strResult = e.Result
-            Catch ex As Exception
-                Throw
-            End Try
+            ' Reading Result on a failed or cancelled asynchronous call throws. In that case
+            ' the error is logged, and only the Finally steps run.
+            strResult = e.Result
             ' Any reply containing "exception" as written, or "error" in any case, is dropped
             ' whole, leaving every field unchanged. A legitimate field containing either word
             ' would drop the reply too.
