@@ -610,9 +610,6 @@ Public Class wcForecast
     Try
         If Not loaded Then
             Call GetDC()
-            'get gDC Form Picturebox Handle
-            oGridlist.gDC = gDCGrid
-            oGridlist2.gDC = gDCGrid2
             ComboBox_AutoComplete.Top = 0
             ComboBox_AutoComplete.Left = 0
             ' Sample texts measured by SetMinColumnWidth to get minimum column widths. They are
