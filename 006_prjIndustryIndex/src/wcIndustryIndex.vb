@@ -1219,12 +1219,12 @@ Public Class wcIndustryIndex
         Try
             Using graphic As Graphics = Graphics.FromHwnd(oTempPictureBox.Handle)
 
-            ' Only a changed colour is stored and drawn, so repeating the same colour costs no
-            ' repaint.
-            If Not oTempGridlist.ForeColorMatrix(R, C) = Color Then
-                oTempGridlist.ForeColorMatrix(R, C) = Color
-                oTempGridlist.DrawCell(R, C, graphic)
-            End If
+                ' Only a changed colour is stored and drawn, so repeating the same colour costs no
+                ' repaint.
+                If Not oTempGridlist.ForeColorMatrix(R, C) = Color Then
+                    oTempGridlist.ForeColorMatrix(R, C) = Color
+                    oTempGridlist.DrawCell(R, C, graphic)
+                End If
             End Using
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub RefreshFontColor ", ex.Message)
@@ -1239,11 +1239,11 @@ Public Class wcIndustryIndex
         Try
             Using graphic As Graphics = Graphics.FromHwnd(oTempPictureBox.Handle)
 
-            ' Only a changed background is stored and drawn.
-            If Not oTempGridlist.BackColorMatrix(R, C) = Color Then
-                oTempGridlist.BackColorMatrix(R, C) = Color
-                oTempGridlist.DrawCell(R, C, graphic)
-            End If
+                ' Only a changed background is stored and drawn.
+                If Not oTempGridlist.BackColorMatrix(R, C) = Color Then
+                    oTempGridlist.BackColorMatrix(R, C) = Color
+                    oTempGridlist.DrawCell(R, C, graphic)
+                End If
             End Using
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub RefreshFontColor ", ex.Message)

@@ -691,12 +691,12 @@ Public Class ucFScoreGScoreAnalysis
         Try
             gDC = PictureBoxFGScore.CreateGraphics()
             Using gDC
-            For i = 0 To arrColumnName.Length - 1
+                For i = 0 To arrColumnName.Length - 1
 
-                mySize = gDC.MeasureString(arrTextColumn(i), ft)
-                arrMinWidthColumn(i) = Math.Round(mySize.Width)
+                    mySize = gDC.MeasureString(arrTextColumn(i), ft)
+                    arrMinWidthColumn(i) = Math.Round(mySize.Width)
 
-            Next
+                Next
             End Using
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub SetMinColumnWidth ", ex.Message)
@@ -969,29 +969,29 @@ Public Class ucFScoreGScoreAnalysis
             Using reddash As New Pen(DownColor, 2), greenDash As New Pen(UpColor, 2), _
                   redDash2 As SolidBrush = New SolidBrush(DownColor), greenDash2 As SolidBrush = New SolidBrush(UpColor)
 
-            G.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
-            G.TextRenderingHint = Drawing.Text.TextRenderingHint.ClearTypeGridFit
-            G.CompositingQuality = Drawing2D.CompositingQuality.HighQuality
+                G.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
+                G.TextRenderingHint = Drawing.Text.TextRenderingHint.ClearTypeGridFit
+                G.CompositingQuality = Drawing2D.CompositingQuality.HighQuality
 
-            Dim chkStatus As String = ""
-            ' The arrRowName keys were added as row + 1 in ws_ReturnValueCompleted, hence the
-            ' offset here. The key type is String, so the Integer is converted to text for the
-            ' lookup.
-            If arrRowName.ContainsKey(Row + 1) Then
-                chkStatus = arrRowName(Row + 1)
-            End If
+                Dim chkStatus As String = ""
+                ' The arrRowName keys were added as row + 1 in ws_ReturnValueCompleted, hence the
+                ' offset here. The key type is String, so the Integer is converted to text for the
+                ' lookup.
+                If arrRowName.ContainsKey(Row + 1) Then
+                    chkStatus = arrRowName(Row + 1)
+                End If
 
-            ' Only the exact strings "Y" and "N" draw a dot. Any other status, including "N/A" or
-            ' lower case, leaves the cell blank.
-            If chkStatus = "Y" Then
-                ' The dot is 10x10 and centred in the cell. For a cell at X 200 with width 70, it
-                ' starts at 200 + 35 - 5 = 230.
-                G.FillEllipse(greenDash2, Rect.X + CInt(Rect.Width / 2) - 5, Rect.Y + CInt(Rect.Height / 2) - 5, 10, 10)
-                Exit Sub
-            ElseIf chkStatus = "N" Then
-                G.FillEllipse(redDash2, Rect.X + CInt(Rect.Width / 2) - 5, Rect.Y + CInt(Rect.Height / 2) - 5, 10, 10)
-                Exit Sub
-            End If
+                ' Only the exact strings "Y" and "N" draw a dot. Any other status, including "N/A" or
+                ' lower case, leaves the cell blank.
+                If chkStatus = "Y" Then
+                    ' The dot is 10x10 and centred in the cell. For a cell at X 200 with width 70, it
+                    ' starts at 200 + 35 - 5 = 230.
+                    G.FillEllipse(greenDash2, Rect.X + CInt(Rect.Width / 2) - 5, Rect.Y + CInt(Rect.Height / 2) - 5, 10, 10)
+                    Exit Sub
+                ElseIf chkStatus = "N" Then
+                    G.FillEllipse(redDash2, Rect.X + CInt(Rect.Width / 2) - 5, Rect.Y + CInt(Rect.Height / 2) - 5, 10, 10)
+                    Exit Sub
+                End If
 
             End Using
         Catch ex As Exception
@@ -1303,24 +1303,24 @@ Public Class ucFScoreGScoreAnalysis
         Try
             Using redDash2 As SolidBrush = New SolidBrush(DownColor), greenDash2 As SolidBrush = New SolidBrush(UpColor)
 
-            G.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
-            G.TextRenderingHint = Drawing.Text.TextRenderingHint.ClearTypeGridFit
-            G.CompositingQuality = Drawing2D.CompositingQuality.HighQuality
-            ' Both custom-drawn legend cells come through here with no column check. The first
-            ' call draws the green dot and the second the red one, then the count wraps back to 0.
-            ' This relies on cell (1,1) being drawn before (1,3) in every paint. The UpColor and
-            ' DownColor setters reset checkCount so that the next paint starts with green.
-            If checkCount = 0 Then
-                ' The dot is 10x10, centred horizontally and 3 pixels above the vertical centre,
-                ' because the offset here is 8 instead of 5.
-                G.FillEllipse(greenDash2, Rect.X + CInt(Rect.Width / 2) - 5, Rect.Y + CInt(Rect.Height / 2) - 8, 10, 10)
-                checkCount += 1
-                Exit Sub
-            ElseIf checkCount = 1 Then
-                G.FillEllipse(redDash2, Rect.X + CInt(Rect.Width / 2) - 5, Rect.Y + CInt(Rect.Height / 2) - 8, 10, 10)
-                checkCount = 0
-                Exit Sub
-            End If
+                G.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
+                G.TextRenderingHint = Drawing.Text.TextRenderingHint.ClearTypeGridFit
+                G.CompositingQuality = Drawing2D.CompositingQuality.HighQuality
+                ' Both custom-drawn legend cells come through here with no column check. The first
+                ' call draws the green dot and the second the red one, then the count wraps back to 0.
+                ' This relies on cell (1,1) being drawn before (1,3) in every paint. The UpColor and
+                ' DownColor setters reset checkCount so that the next paint starts with green.
+                If checkCount = 0 Then
+                    ' The dot is 10x10, centred horizontally and 3 pixels above the vertical centre,
+                    ' because the offset here is 8 instead of 5.
+                    G.FillEllipse(greenDash2, Rect.X + CInt(Rect.Width / 2) - 5, Rect.Y + CInt(Rect.Height / 2) - 8, 10, 10)
+                    checkCount += 1
+                    Exit Sub
+                ElseIf checkCount = 1 Then
+                    G.FillEllipse(redDash2, Rect.X + CInt(Rect.Width / 2) - 5, Rect.Y + CInt(Rect.Height / 2) - 8, 10, 10)
+                    checkCount = 0
+                    Exit Sub
+                End If
 
             End Using
         Catch ex As Exception
