@@ -19,8 +19,6 @@ Public Class wcForecast
     Dim WithEvents oGridlist As clsGridList.clsGridList
     Private oGridlist2 As clsGridList.clsGridList
     Private gDC As Graphics
-    Private gDCGrid As Graphics
-    Private gDCGrid2 As Graphics
     Private m_RequestedSymbol As String = ""
     Dim loaded As Boolean
     Dim FlagMouseWheel As Boolean
@@ -758,13 +756,9 @@ Public Class wcForecast
     Private Sub GetDC()
         Try
             If gDC IsNot Nothing Then gDC.Dispose()
-            If gDCGrid IsNot Nothing Then gDCGrid.Dispose()
-            If gDCGrid2 IsNot Nothing Then gDCGrid2.Dispose()
             gDC = System.Drawing.Graphics.FromHwnd(PictureBox1.Handle)
-            gDCGrid = System.Drawing.Graphics.FromHwnd(PictureBox1.Handle)
-            gDCGrid2 = System.Drawing.Graphics.FromHwnd(PictureBox1.Handle)
-            oGridlist.gDC = gDCGrid
-            oGridlist2.gDC = gDCGrid2
+            oGridlist.gDC = gDC
+            oGridlist2.gDC = gDC
 
         Catch ex As Exception
             RaiseEvent SendErrorMsg("GetDC", ex.Message)
