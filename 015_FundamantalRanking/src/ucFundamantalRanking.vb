@@ -56,7 +56,7 @@ Public Class ucFundamantalRanking
 
     Dim oRowAColor As Color
     Dim oRowBColor As Color
-    Dim isOnOrOff As String = "False"
+    Dim isOnOrOff As String = "True"
     Dim oBgColor As Color
     Dim oGridColor As Color
 
@@ -763,6 +763,9 @@ Public Class ucFundamantalRanking
                 ' The sample texts set here are what SetMinColumnWidth measures.
                 SetArrTextColWidth()
                 SetMinColumnWidth()
+                ' setClickOnOff flips the state, so the state the host restored is flipped first and
+                ' comes out as it was.
+                isOnOrOff = If(isOnOrOff = "True", "False", "True")
                 setClickOnOff()
                 SetFontHeaderColor()
                 ' Starts the asynchronous request. Its data are normally not here yet when the

@@ -601,8 +601,8 @@ Public Class frmMain
         widget.IndexCmd = My.Settings.RankingIndexCmd
         widget.IndexPriod = My.Settings.RankingIndexPriod
         widget.IndexSelectGroup = My.Settings.RankingIndexSelectGroup
-        ' LoadControl flips OnOffSymbol, the infographic's state ("True" shown) that ItemChange saves.
-        widget.OnOffSymbol = If(My.Settings.RankingOnOffSymbol = "False", "True", "False")
+        ' The infographic's state ("True" shown) that ItemChange saves.
+        widget.OnOffSymbol = My.Settings.RankingOnOffSymbol
         widget.HeightPictureBoxRanking = My.Settings.RankingHeight
         widget.FontName = "Tahoma"
         widget.FontSize = 9
