@@ -5,8 +5,9 @@ Imports TorneRel.Libraries.StockGridView
 
 Public Class FundamentalStatusTests
     ''' <summary>The Fundamental Status page of a new main app, its values and markets loaded.</summary>
-    Private Function NewPage(ByRef main As frmMain) As ucFundamentalStatus
+    Private Function NewPage(ByRef main As frmMain, Optional ByVal server As MarketService.MarketServer = Nothing) As ucFundamentalStatus
         main = TestMarket.NewMain()
+        If server IsNot Nothing Then main.ServiceUrl = server.Url
         ' The widget hands its replies to the UI thread with Invoke, which needs the window of the main form, as in the
         ' running program; its handle is made without showing it (which would load every page).
         Assert.NotEqual(IntPtr.Zero, main.Handle)
@@ -66,6 +67,28 @@ Public Class FundamentalStatusTests
         Assert.True(TestMarket.Pump(Function() Me.Status(widget, "3").ControlsStatus.lblLevel.Text = "1/20" AndAlso widget.ComboBoxMarketStatus.Enabled))
         Assert.Equal("95", widget.MarketStatus)
         Assert.Equal("B+", Me.Status(widget, "6").ValueStatus.Grade)
+    End Sub
+
+    <Fact>
+    Public Sub MarketNamesWithSpacesAroundThemAreListedAndChosenTrimmed()
+        Dim server As MarketService.MarketServer = TestMarket.StartServer()
+        server.Market.Indices(0).Symbol = " set "
+        Try
+            Dim main As frmMain = Nothing
+            Dim widget As ucFundamentalStatus = Me.NewPage(main, server)
+            Assert.Equal({"SET", "1"}, {widget.ComboBoxMarketStatus.Text, widget.MarketStatus})
+            Assert.Empty(main.lstLog.Items.Cast(Of String)())
+        Finally
+            server.Stop()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BgColorSetAfterLoadColoursTheControl()
+        Dim main As frmMain = Nothing
+        Dim widget As ucFundamentalStatus = Me.NewPage(main)
+        widget.BgColor = Color.Navy
+        Assert.Equal(Color.Navy, widget.BackColor)
     End Sub
 
     <Fact>

@@ -185,6 +185,7 @@ Public Class ucFundamentalStatus
             If m_BgColor <> Value Then
                 m_BgColor = Value
                 If bLoaded Then
+                    SetBgColor()
                     If bLoaded Then
                         If oFrmRanking IsNot Nothing Then oFrmRanking.SetStyleForm()
                     End If
@@ -896,7 +897,7 @@ Public Class ucFundamentalStatus
                     ListMarketStatusName.Clear()
                     For iValue = 0 To UBound(DataArrayMode)
                         DataArrayType = DataArrayMode(iValue).Split(";")
-                        sltMarketStatus.Items.Add(DataArrayType(1))
+                        sltMarketStatus.Items.Add(DataArrayType(1).Trim)
                         ListMarketStatusID.Add(DataArrayType(0).Trim)
                         ListMarketStatusName.Add(DataArrayType(1).Trim)
                     Next
