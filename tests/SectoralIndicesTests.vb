@@ -120,6 +120,23 @@ Public Class SectoralIndicesTests
     End Sub
 
     <Fact>
+    Public Sub AVolumeBeyondTwoBillionIsShownAndTheRestStillFills()
+        Dim server As MarketServer = TestMarket.StartServer()
+        server.Market.FindStock("KBANK").Volume += 3000000000.0
+        Try
+            Dim main As frmMain = Nothing
+            Dim widget As wcSectoralIndices = Me.LoadPage(main, server)
+            Assert.Equal("3090700000", Me.Grid(widget, "Sector").TextMatrix(5, 8))
+            Assert.Equal("STEEL", Me.Grid(widget, "Sector").TextMatrix(22, 1))
+            Assert.Equal({"BANK", "3090700000"}, {Me.Grid(widget, "MostValue").TextMatrix(3, 1), Me.Grid(widget, "MostValue").TextMatrix(3, 3)})
+            Assert.Equal("FOOD", Me.Grid(widget, "Loser").TextMatrix(3, 1))
+            Assert.Empty(main.lstLog.Items.Cast(Of String)())
+        Finally
+            server.Stop()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AReplyWithoutDateTimeLeavesTheSetRowEmptyAndFillsTheRest()
         Dim server As MarketServer = TestMarket.StartServer()
         server.Market.Date = ""

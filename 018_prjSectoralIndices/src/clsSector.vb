@@ -10,7 +10,7 @@ Public Class clsSector
     Private _PChg As Double
     Private _High As Double
     Private _Low As Double
-    Private _Volume As Integer
+    Private _Volume As Long
     Private _Value As Double
 
     Public Property Sector() As String
@@ -76,11 +76,11 @@ Public Class clsSector
         End Set
     End Property
 
-    Public Property Volume() As Integer
+    Public Property Volume() As Long
         Get
             Return _Volume
         End Get
-        Set(ByVal value As Integer)
+        Set(ByVal value As Long)
             _Volume = value
         End Set
     End Property

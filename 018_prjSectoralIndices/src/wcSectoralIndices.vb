@@ -1978,11 +1978,7 @@ Public Class wcSectoralIndices
                                 .PChg = CDbl(arrText(4))
                                 .High = CDbl(arrText(5))
                                 .Low = CDbl(arrText(6))
-                                ' CInt rounds, and the result must fit in Int32. A volume above
-                                ' 2,147,483,647 overflows, and the exception skips every later
-                                ' record and the four Add calls below, leaving the lists partly
-                                ' filled.
-                                .Volume = CInt(arrText(7))
+                                .Volume = CLng(arrText(7))
                                 .Value = CDbl(arrText(8))
                             End With
                             oSectorList.Sectors.Add(oSector)
@@ -1992,7 +1988,7 @@ Public Class wcSectoralIndices
                             With oMostVal
                                 .Sector = arrText(0)
                                 .Last = CDbl(arrText(1))
-                                .Volume = CInt(arrText(2))
+                                .Volume = CLng(arrText(2))
                                 .Value = CDbl(arrText(3))
                                 ' MOST records carry no change, so it is taken from the SECTOR
                                 ' entry with the same name. Only SECTOR records already parsed are
