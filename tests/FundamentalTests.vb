@@ -38,6 +38,24 @@ Public Class FundamentalTests
     End Sub
 
     <Fact>
+    Public Sub SymbolSetWhileItsRequestIsOutIsIgnored()
+        Dim main As frmMain = Nothing
+        Dim widget As prjFundamental.wcFundamental = Me.LoadPtt(main)
+        Dim worker As ComponentModel.BackgroundWorker = Part(Of ComponentModel.BackgroundWorker)(widget, "BgWorker")
+        ' The service answers only once the market is let go.
+        Threading.Monitor.Enter(TestMarket.Server.Market)
+        Try
+            widget.SymbolList = "KBANK"
+            Assert.True(TestMarket.Pump(Function() Not worker.IsBusy))
+            widget.SymbolList = "CPALL"
+        Finally
+            Threading.Monitor.Exit(TestMarket.Server.Market)
+        End Try
+        Assert.True(TestMarket.Pump(Function() widget.ComboBox.Enabled))
+        Assert.Equal({"KBANK", "KBANK"}, {widget.SymbolList, widget.ComboBox.Text})
+    End Sub
+
+    <Fact>
     Public Sub ForecastAndView246ButtonsOpenTheSymbolInThosePages()
         Dim main As frmMain = Nothing
         Dim widget As prjFundamental.wcFundamental = Me.LoadPtt(main)

@@ -371,8 +371,9 @@ Public Class wcFundamental
 
 
     ''' <summary>
-    ''' A new symbol is ignored while BgWorker is running. After load it is fetched only if it is in
-    ''' the autocomplete source. Before load it is only stored, and LoadControl fetches it.
+    ''' A new symbol is ignored while BgWorker is running or its request is out. After load it is
+    ''' fetched only if it is in the autocomplete source. Before load it is only stored, and
+    ''' LoadControl fetches it.
     ''' </summary>
     Public Property SymbolList() As String
         Get
@@ -380,7 +381,7 @@ Public Class wcFundamental
         End Get
         Set(ByVal value As String)
             If value <> m_SymbolList Then
-                If BgWorker.IsBusy = True Then Exit Property
+                If BgWorker.IsBusy = True OrElse bGetWs = False Then Exit Property
                 m_SymbolList = value
                 If bLoaded Then
                     If CheckInAutoComplete(m_SymbolList) Then
